@@ -1,0 +1,80 @@
+Imports System.Windows.Forms
+
+''' <summary>
+''' Grid where Enter moves right like Tab until the last column.
+''' </summary>
+Public Class clsDataGridViewEx
+    Inherits DataGridView
+
+    <System.Security.Permissions.UIPermissionAttribute(System.Security.Permissions.SecurityAction.LinkDemand, Window:=System.Security.Permissions.UIPermissionWindow.AllWindows)> _
+    Protected Overrides Function ProcessDialogKey(ByVal keyData As System.Windows.Forms.Keys) As Boolean
+        ' In the last column Enter keeps its default handling; modifiers are masked off, so Enter
+        ' with Shift or Ctrl counts too.
+        If Me.CurrentCell IsNot Nothing AndAlso _
+           ((keyData And Keys.KeyCode) = Keys.Enter And Me.CurrentCell.ColumnIndex < ColumnCount - 1) Then
+            Return Me.ProcessTabKey(keyData)
+        Else
+            Return MyBase.ProcessDialogKey(keyData)
+        End If
+    End Function
+    <System.Security.Permissions.SecurityPermissionAttribute(System.Security.Permissions.SecurityAction.LinkDemand, _
+                                                              Flags:=System.Security.Permissions.SecurityPermissionFlag.UnmanagedCode)> _
+    Protected Overrides Function ProcessDataGridViewKey(ByVal e As System.Windows.Forms.KeyEventArgs) As Boolean
+        ' Same rule for Enter arriving as a grid key event rather than as a dialog key.
+        If Me.CurrentCell IsNot Nothing AndAlso _
+           (e.KeyCode = Keys.Enter And Me.CurrentCell.ColumnIndex < ColumnCount - 1) Then
+            Return Me.ProcessTabKey(e.KeyCode)
+        Else
+            Return MyBase.ProcessDataGridViewKey(e)
+        End If
+    End Function
+
+    ''' <summary>
+    ''' DataGridViewのキー操作設定メソッド
+    ''' </summary>
+    ''' <param name="sender"></param>
+    ''' <param name="e"></param>
+    ''' <remarks></remarks>
+    Private Sub dgvTorihiki_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+        Dim col As Short = CurrentCellAddress.X
+        Dim row As Integer = CurrentCellAddress.Y
+        Dim data As String
+
+        'Deleteキー押下
+        If e.KeyCode = Keys.Delete Or e.KeyCode = Keys.Back Then
+            ' The blank is written inside an edit cycle so it is committed; a blank CalendarCell
+            ' is refilled with the current date on its next edit.
+            If CurrentCell IsNot Nothing AndAlso Not CurrentCell.ReadOnly Then
+                BeginEdit(False)
+                Me(col, row).Value = ""
+                EndEdit()
+
+            End If
+            'ctrl+V押下
+        ElseIf e.KeyCode = Keys.V And e.Control AndAlso CurrentCell IsNot Nothing Then
+            If TypeOf Columns.Item(col) Is DataGridViewTextBoxColumn Then
+                'now the column is textBox without background color.
+                If CurrentCell IsNot Nothing AndAlso Not CurrentCell.ReadOnly() Then
+                    Dim cutRow As Integer = CurrentCell.RowIndex
+                    data = Clipboard.GetText()
+                    If Not String.IsNullOrEmpty(data) Then
+                        'replace line feed
+                        data = data.Replace(vbCrLf, vbLf)
+                        data = data.Replace(vbCr, vbLf)
+                        'cut trailing LF because many people do not want trailing LF.
+                        data = data.TrimEnd(vbLf.ToCharArray())
+
+                        BeginEdit(False)
+                        CurrentCell.Value = data
+                        ' Clearing the current cell forces the grid out of edit mode; col and row
+                        ' restore the selection afterwards.
+                        CurrentCell = Nothing
+                        EndEdit()
+                        CurrentCell = Me(col, row) 'reset the cursor position
+                    End If
+                End If
+            End If
+        End If
+    End Sub
+
+End Class

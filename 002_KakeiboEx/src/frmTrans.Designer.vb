@@ -40,7 +40,7 @@ Partial Class frmTrans
         Me.txtTekiyou = New System.Windows.Forms.TextBox()
         Me.cmdOk = New System.Windows.Forms.Button()
         Me.cmdCancel = New System.Windows.Forms.Button()
-        Me.dtpTransDate = New KakeiboExLogic.clsDbDateTimePicker()
+        Me.dtpTransDate = New KakeiboEx.clsDbDateTimePicker()
         Me.gbTrnFrom.SuspendLayout()
         Me.gbTrnTo.SuspendLayout()
         Me.SuspendLayout()
@@ -275,5 +275,5 @@ Partial Class frmTrans
     Friend WithEvents txtTekiyou As System.Windows.Forms.TextBox
     Friend WithEvents cmdOk As System.Windows.Forms.Button
     Friend WithEvents cmdCancel As System.Windows.Forms.Button
-    Friend WithEvents dtpTransDate As KakeiboExLogic.clsDbDateTimePicker
+    Friend WithEvents dtpTransDate As KakeiboEx.clsDbDateTimePicker
 End Class

@@ -25,6 +25,15 @@ Public Class clsMasterScreenItem
         End Get
     End Property
 
+    ''' <summary>
+    ''' 口座コードで費目マスタを引く（GetHimokuMasterと同じ）
+    ''' </summary>
+    Default ReadOnly Property Item(ByVal p_strWhereKouzaCode As String) As DataTable
+        Get
+            Return GetHimokuMaster(p_strWhereKouzaCode)
+        End Get
+    End Property
+
     ReadOnly Property HimokuType() As DataTable
         Get
             Return dtHimokuType

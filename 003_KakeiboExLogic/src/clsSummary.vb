@@ -103,9 +103,9 @@ Public Class clsSummary
         If strUnit = "月" Then
             ' The end is twelve units after the base date. Example: base 2020/04/01 by month gives
             ' 2021/04/01, so the headers run 2020/04 to 2021/03.
-            strBaseTemp = DateAdd(DateInterval.Month, 12, strBase)
+            strBaseTemp = DateAdd(DateInterval.Month, 12, CDate(strBase))
         ElseIf strUnit = "年" Then
-            strBaseTemp = DateAdd(DateInterval.Year, 12, strBase)
+            strBaseTemp = DateAdd(DateInterval.Year, 12, CDate(strBase))
         Else
             Exit Sub
         End If

@@ -179,7 +179,7 @@ Public Class clsChart
                       And T.Field(Of String)("DATA_KIND") = "1" _
                       And (T.Field(Of String)("DELETE_FLAG") = "0" Or T.Field(Of String)("DELETE_FLAG") Is Nothing)
                            Select T, B, KM
-                           Order By KM.Field(Of String)("KOUZA_CODE"), T.Field(Of Date)("SHIHARAI_DATE")
+                           Order By KM.Field(Of String)("KOUZA_CODE"), T.Field(Of Date)("SHIHARAI_DATE"), T.Field(Of Integer)("SEQ")
             dtRangeDataTable.Rows.Clear()
 
             ' Date.MaxValue marks that no row is pending yet, so the first transaction does not
@@ -213,7 +213,7 @@ Public Class clsChart
 
                 End If
                 ' Each transaction overwrites the balance, so the entry keeps the balance of the
-                ' last transaction read for that day.
+                ' last transaction of that day in SEQ order.
                 decChartBalance = TorihikiDataRow.B.Field(Of Decimal)("BALANCE")
             Next
 
@@ -282,7 +282,8 @@ Public Class clsChart
                   And (CDate(strRangeDateFrom) <= T.Field(Of Date)("SHIHARAI_DATE") And CDate(strRangeDateTo) >= T.Field(Of Date)("SHIHARAI_DATE")) _
                   And HM.Field(Of String)("TYPE") = "1" _
                   And T.Field(Of String)("DATA_KIND") = "1" _
-                  And (T.Field(Of String)("DELETE_FLAG") = "0" Or T.Field(Of String)("DELETE_FLAG") Is Nothing)
+                  And (T.Field(Of String)("DELETE_FLAG") = "0" Or T.Field(Of String)("DELETE_FLAG") Is Nothing) _
+                  And (TM.Field(Of String)("DELETE_FLAG") = "0" Or TM.Field(Of String)("DELETE_FLAG") Is Nothing)
                        Group By HimokuCode = TM.Field(Of String)("HIMOKU_CODE") Into Kingaku = Sum(TM.Field(Of Decimal)("KINGAKU"))
         Dim row As DataRow
         Dim objMS As New clsMasterScreenItem

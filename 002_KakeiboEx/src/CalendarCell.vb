@@ -13,8 +13,11 @@ Public Class CalendarCell
 
 
     Public Overrides Sub InitializeEditingControl(ByVal rowIndex As Integer, ByVal initialFormattedValue As Object, ByVal dataGridViewCellStyle As DataGridViewCellStyle)
-        MyBase.InitializeEditingControl(rowIndex, initialFormattedValue, dataGridViewCellStyle)
+        ' The text box cell's own setup is not called: under Mono it replaces the grid's editing
+        ' control with a text box. The picker is tied to the grid before its value is set, because
+        ' a value change notifies the grid.
         Dim ctl As CalendarEditingControl = Me.DataGridView.EditingControl
+        ctl.EditingControlDataGridView = Me.DataGridView
 
         ' A missing, DBNull or blank value opens the picker at the current date and time; the
         ' latter two also write it back as "yyyy/MM/dd" text, so the cell is no longer empty.

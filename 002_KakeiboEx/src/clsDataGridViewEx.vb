@@ -6,8 +6,93 @@ Imports System.Windows.Forms
 Public Class clsDataGridViewEx
     Inherits DataGridView
 
+    ' Mono's DataGridView raises no RowValidating or RowValidated, raises CellValidated before it
+    ' commits the edited value, and takes IsCurrentRowDirty from the current cell only. Under Mono
+    ' this grid raises the row events when the current row is left and CellValidated after the
+    ' commit, and keeps the row's dirty state, as the screens' handlers expect.
+    Private ReadOnly blnMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
+    Private blnRowDirty As Boolean
+    Private objPendingValidated As DataGridViewCellEventArgs
+
+    Public Shadows ReadOnly Property IsCurrentCellDirty() As Boolean
+        Get
+            Return MyBase.IsCurrentCellDirty OrElse (blnMono AndAlso IsCurrentCellInEditMode AndAlso
+                TypeOf EditingControl Is IDataGridViewEditingControl AndAlso CType(EditingControl, IDataGridViewEditingControl).EditingControlValueChanged)
+        End Get
+    End Property
+
+    Public Shadows ReadOnly Property IsCurrentRowDirty() As Boolean
+        Get
+            Return If(blnMono, blnRowDirty OrElse IsCurrentCellDirty, MyBase.IsCurrentRowDirty)
+        End Get
+    End Property
+
+    Protected Overrides Sub OnCellValidated(ByVal e As DataGridViewCellEventArgs)
+        If blnMono AndAlso IsCurrentCellInEditMode Then
+            objPendingValidated = e
+        Else
+            MyBase.OnCellValidated(e)
+        End If
+    End Sub
+
+    Protected Overrides Sub OnCellValueChanged(ByVal e As DataGridViewCellEventArgs)
+        MyBase.OnCellValueChanged(e)
+        If blnMono AndAlso CurrentCell IsNot Nothing AndAlso e.RowIndex = CurrentCell.RowIndex Then
+            blnRowDirty = True
+            RaisePendingValidated()
+        End If
+    End Sub
+
+    Protected Overrides Sub OnCellEndEdit(ByVal e As DataGridViewCellEventArgs)
+        RaisePendingValidated()
+        MyBase.OnCellEndEdit(e)
+    End Sub
+
+    Private Sub RaisePendingValidated()
+        If objPendingValidated IsNot Nothing Then
+            Dim objArgs = objPendingValidated
+            objPendingValidated = Nothing
+            MyBase.OnCellValidated(objArgs)
+        End If
+    End Sub
+
+    Protected Overrides Function SetCurrentCellAddressCore(ByVal columnIndex As Integer, ByVal rowIndex As Integer, ByVal setAnchorCellAddress As Boolean, ByVal validateCurrentCell As Boolean, ByVal throughMouseClick As Boolean) As Boolean
+        If blnMono AndAlso CurrentCell IsNot Nothing AndAlso rowIndex <> CurrentCell.RowIndex AndAlso Not ValidateCurrentRow() Then
+            Return False
+        End If
+        Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
+    End Function
+
+    Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
+        If blnMono AndAlso CurrentCell IsNot Nothing AndAlso Not ValidateCurrentRow() Then
+            e.Cancel = True
+        End If
+        MyBase.OnValidating(e)
+    End Sub
+
+    ''' <summary>
+    ''' Mono only: ends the cell edit, then raises RowValidating and, unless cancelled, RowValidated.
+    ''' </summary>
+    Private Function ValidateCurrentRow() As Boolean
+        If IsCurrentCellInEditMode AndAlso Not EndEdit() Then
+            Return False
+        End If
+        Dim objArgs As New DataGridViewCellCancelEventArgs(CurrentCell.ColumnIndex, CurrentCell.RowIndex)
+        OnRowValidating(objArgs)
+        If objArgs.Cancel Then
+            Return False
+        End If
+        OnRowValidated(New DataGridViewCellEventArgs(objArgs.ColumnIndex, objArgs.RowIndex))
+        blnRowDirty = False
+        Return True
+    End Function
+
     <System.Security.Permissions.UIPermissionAttribute(System.Security.Permissions.SecurityAction.LinkDemand, Window:=System.Security.Permissions.UIPermissionWindow.AllWindows)> _
     Protected Overrides Function ProcessDialogKey(ByVal keyData As System.Windows.Forms.Keys) As Boolean
+        ' Esc outside a cell edit drops the row's changes, as the row edit is cancelled.
+        If blnMono AndAlso keyData = Keys.Escape AndAlso Not IsCurrentCellInEditMode Then
+            blnRowDirty = False
+        End If
         ' In the last column Enter keeps its default handling; modifiers are masked off, so Enter
         ' with Shift or Ctrl counts too.
         If Me.CurrentCell IsNot Nothing AndAlso _

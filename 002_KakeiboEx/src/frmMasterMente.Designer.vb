@@ -149,8 +149,8 @@ Partial Class frmMasterMente
     Friend WithEvents tab As System.Windows.Forms.TabControl
     Friend WithEvents tabKouzaMaster As System.Windows.Forms.TabPage
     Friend WithEvents tabHimokuMaster As System.Windows.Forms.TabPage
-    Friend WithEvents dgvKouzaMaster As System.Windows.Forms.DataGridView
-    Friend WithEvents dgvHimokuMaster As System.Windows.Forms.DataGridView
+    Friend WithEvents dgvKouzaMaster As KakeiboEx.clsDataGridViewEx
+    Friend WithEvents dgvHimokuMaster As KakeiboEx.clsDataGridViewEx
     Friend WithEvents cmdSeqPlus As System.Windows.Forms.Button
     Friend WithEvents cmdSeqMin As System.Windows.Forms.Button
     Friend WithEvents cmdDel As System.Windows.Forms.Button

@@ -370,7 +370,8 @@ Public Class clsTorihikiSearch
 
                 Dim cols = From TM In g_objDataMng.TorihikiMeisaiTable
                            Join HM In HimokuMaster On TM.Field(Of String)("HIMOKU_CODE") Equals HM.Field(Of String)("HIMOKU_CODE")
-                           Where TM.Field(Of String)("TORIHIKI_NO") = drSimTorihiki("取引番号")
+                           Where TM.Field(Of String)("TORIHIKI_NO") = drSimTorihiki("取引番号") _
+                           And (TM.Field(Of String)("DELETE_FLAG") Is Nothing Or TM.Field(Of String)("DELETE_FLAG") = "0")
                            Select TM, HM
 
                 drSimTorihiki("複数明細用テキスト") = ""
@@ -576,7 +577,7 @@ Public Class clsTorihikiSearch
         g_objSumBalance.UpBalance(objTorihikiDetail.KouzaCode, strMinDate)
 
         '明細数を更新
-        dvDispSimTorihikiView.Item(EditingRowIndex).Item("明細数") = objTorihikiDetail.TorihikiMeisaiView.Count
+        dtSimTorihiki.Select("取引番号='" & objTorihikiDetail.TorihikiNo & "'")(0).Item("明細数") = objTorihikiDetail.TorihikiMeisaiView.Count
     End Sub
 
     ''' <summary>
@@ -888,7 +889,11 @@ Public Class clsTorihikiSearch
                 Next
 
                 For i As Integer = 0 To intSaveSeqNo.GetLength(1) - 1
-                    dtSimTorihiki.Select("取引番号='" & intSaveSeqNo(0, i) & "'")(0).Item("順番") = intSaveSeqNo(1, i)
+                    ' A same-day row hidden by the data-kind filter is not in the list; only its SEQ changes.
+                    rowA = dtSimTorihiki.Select("取引番号='" & intSaveSeqNo(0, i) & "'")
+                    If rowA.Length > 0 Then
+                        rowA(0).Item("順番") = intSaveSeqNo(1, i)
+                    End If
                     g_objDataMng.TorihikiTable.Select("TORIHIKI_NO='" & intSaveSeqNo(0, i) & "'")(0).Item("SEQ") = intSaveSeqNo(1, i)
                 Next
 

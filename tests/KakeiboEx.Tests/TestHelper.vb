@@ -57,16 +57,16 @@ Module TestHelper
     End Function
 
     ''' <summary>
-    ''' p_actionの間に出たメッセージボックスにp_resultで答え、その本文を返す
+    ''' p_actionの間に開いたモーダル画面（メッセージボックスを含む）をp_handlerに渡す
     ''' </summary>
-    Public Function AnswerMessageBox(ByVal p_result As DialogResult, ByVal p_action As Action) As List(Of String)
-        Dim lstMessages As New List(Of String)
+    Public Sub WithDialogs(ByVal p_handler As Action(Of Form), ByVal p_action As Action)
+        Dim lstSeen As New List(Of Form)
         Dim tmr As New Timer With {.Interval = 100}
         AddHandler tmr.Tick, Sub()
-                                 For Each frm As Form In Application.OpenForms
-                                     If frm.GetType().Name = "MessageBoxForm" Then
-                                         lstMessages.Add(CStr(frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(frm)))
-                                         frm.DialogResult = p_result
+                                 For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
+                                     If frm.Modal AndAlso frm.Visible AndAlso Not lstSeen.Contains(frm) Then
+                                         lstSeen.Add(frm)
+                                         p_handler(frm)
                                          Exit For
                                      End If
                                  Next
@@ -78,7 +78,38 @@ Module TestHelper
             tmr.Stop()
             tmr.Dispose()
         End Try
+    End Sub
+
+    ''' <summary>
+    ''' p_actionの間に出たメッセージボックスにp_resultで答え、その本文を返す
+    ''' </summary>
+    Public Function AnswerMessageBox(ByVal p_result As DialogResult, ByVal p_action As Action) As List(Of String)
+        Dim lstMessages As New List(Of String)
+        WithDialogs(Sub(frm)
+                        lstMessages.Add(MessageText(frm))
+                        frm.DialogResult = p_result
+                    End Sub, p_action)
         Return lstMessages
     End Function
+
+    Public Function MessageText(ByVal p_frm As Form) As String
+        Return CStr(p_frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(p_frm))
+    End Function
+
+    ''' <summary>
+    ''' 利用者と同じくセルを編集する（コンボは位置、日付は日付、他は文字）。確定は次のセルへ移った時
+    ''' </summary>
+    Public Sub EditCell(ByVal p_dgv As DataGridView, ByVal p_intRow As Integer, ByVal p_strColumn As String, ByVal p_objValue As Object)
+        p_dgv.CurrentCell = p_dgv(p_strColumn, p_intRow)
+        p_dgv.BeginEdit(True)
+        If TypeOf p_dgv.EditingControl Is ComboBox Then
+            CType(p_dgv.EditingControl, ComboBox).SelectedIndex = CInt(p_objValue)
+        ElseIf TypeOf p_dgv.EditingControl Is DateTimePicker Then
+            CType(p_dgv.EditingControl, DateTimePicker).Value = CDate(p_objValue)
+        Else
+            p_dgv.EditingControl.Text = CStr(p_objValue)
+        End If
+        Application.DoEvents()
+    End Sub
 
 End Module

@@ -1,0 +1,241 @@
+Imports KakeiboExDataAccess
+Imports KakeiboExLogic
+
+''' <summary>
+''' 主画面：家計簿の新規・開く・保存・終了と、一覧での取引の入力・変更・削除・並べ替え
+''' </summary>
+Public Class MainScreenTest
+
+    Private Function Grid(ByVal p_frm As KakeiboEx.frmMain) As DataGridView
+        Return p_frm.dgvTorihiki
+    End Function
+
+    Private Function RowOf(ByVal p_frm As KakeiboEx.frmMain, ByVal p_strNo As String) As Integer
+        For Each dgr As DataGridViewRow In Grid(p_frm).Rows
+            If CStr(dgr.Cells("取引番号").Value) = p_strNo Then Return dgr.Index
+        Next
+        Return -1
+    End Function
+
+    Private Function Cell(ByVal p_frm As KakeiboEx.frmMain, ByVal p_strNo As String, ByVal p_strColumn As String) As String
+        Return CStr(Grid(p_frm).Rows(RowOf(p_frm, p_strNo)).Cells(p_strColumn).Value)
+    End Function
+
+    Private Function Balance(ByVal p_strNo As String) As Decimal
+        Return CDec(g_objSumBalance.BalanceTable.Rows.Find(p_strNo)("BALANCE"))
+    End Function
+
+    <Fact>
+    Public Sub NewBookAsksBeforeDroppingChanges()
+        Using frm = OpenSampleBook()
+            Search(frm).DeleteTorihiki(RowOf(frm, "T000001"))
+
+            Dim lstMessages = AnswerMessageBox(DialogResult.Cancel, Sub() frm.mnuNew.PerformClick())
+            Assert.Equal({"データに変更があります。保存しますか。 "}, lstMessages)
+            Assert.Equal(4, g_objDataMng.TorihikiTable.Rows.Count)
+
+            AnswerMessageBox(DialogResult.No, Sub() frm.mnuNew.PerformClick())
+            Assert.Equal(0, g_objDataMng.TorihikiTable.Rows.Count)
+            Assert.Equal(21, g_objDataMng.HimokuMasterTable.Rows.Count)
+            Assert.EndsWith("（新規）", frm.Text)
+            Assert.Equal(0, Grid(frm).Rows.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub OpenedBookListsFirstAccount()
+        Using frm = OpenSampleBook()
+            Assert.Equal("現金", frm.cmbKouza.Text)
+            Assert.Equal(3, Grid(frm).Rows.Count)
+            Assert.Equal("3件の取引を表示しています。", frm.lblInfo.Text)
+            Assert.Equal("8,000", Cell(frm, "T000004", "残高"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SaveWritesBookThatOpensAgain()
+        Using frm = OpenSampleBook()
+            Search(frm).DeleteTorihiki(RowOf(frm, "T000001"))
+            frm.mnuDataUp.PerformClick()
+            Assert.StartsWith("保存しました。", frm.lblInfo.Text)
+
+            Dim objBook As New clsDataMng
+            objBook.ReadData(Search(frm).XmlPath)
+            Assert.Equal("1", objBook.TorihikiTable.Rows.Find("T000001")("DELETE_FLAG"))
+            Assert.Equal("0", objBook.TorihikiTable.Rows.Find("T000002")("DELETE_FLAG"))
+            Assert.Equal(2, objBook.TorihikiMeisaiTable.Select("TORIHIKI_NO='T000004'").Length)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SearchFiltersByDataKindAndDate()
+        Using frm = OpenSampleBook()
+            frm.dtpDateFrom.Value = New Date(Now.Year, 1, 10)
+            frm.dtpDateFrom.Checked = True
+            frm.cmdSearch.PerformClick()
+            Assert.Equal(1, Grid(frm).Rows.Count)
+            Assert.Equal("8,000", Cell(frm, "T000004", "残高"))
+
+            frm.cmbDataKind.SelectedIndex = 2
+            frm.cmdSearch.PerformClick()
+            Assert.Equal(0, Grid(frm).Rows.Count)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EnteredTransactionIsStoredWithBalance()
+        Using frm = OpenSampleBook()
+            frm.cmdNew.PerformClick()
+            Dim intRow = Grid(frm).Rows.Count - 1
+            EditCell(Grid(frm), intRow, "支払日", New Date(Now.Year, 1, 20))
+            EditCell(Grid(frm), intRow, "費目", 1)
+            EditCell(Grid(frm), intRow, "摘要", "昼食")
+            EditCell(Grid(frm), intRow, "出金", "=100*3")
+            Grid(frm).CurrentCell = Grid(frm)(0, 0)
+
+            Assert.Equal("取引を変更しました。", frm.lblInfo.Text)
+            Dim objTorihiki = g_objDataMng.TorihikiTable.Rows.Find("T000005")
+            Assert.Equal(New Date(Now.Year, 1, 20), objTorihiki("SHIHARAI_DATE"))
+            Assert.Equal("昼食", objTorihiki("TEKIYOU"))
+            Dim objMeisai = g_objDataMng.TorihikiMeisaiTable.Rows.Find({"T000005", 1})
+            Assert.Equal("H001", objMeisai("HIMOKU_CODE"))
+            Assert.Equal(300D, CDec(objMeisai("KINGAKU")))
+            Assert.Equal("=100*3", objMeisai("KINGAKU_INPUT_VALUE"))
+            Assert.Equal(7700D, Balance("T000005"))
+            Assert.Equal("7,700", Cell(frm, "T000005", "残高"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub InvalidAmountShowsMessageAndKeepsCell()
+        Using frm = OpenSampleBook()
+            frm.cmdNew.PerformClick()
+            Dim intRow = Grid(frm).Rows.Count - 1
+            EditCell(Grid(frm), intRow, "費目", 1)
+            EditCell(Grid(frm), intRow, "出金", "abc")
+            Dim lstMessages = AnswerMessageBox(DialogResult.OK, Sub() Grid(frm).CurrentCell = Grid(frm)("摘要", intRow))
+            Assert.Equal({"金額または=で始まる計算式を入力してください。"}, lstMessages)
+            Assert.True(Grid(frm).IsCurrentCellInEditMode)
+            Assert.Equal("出金", Grid(frm).CurrentCell.OwningColumn.Name)
+
+            Grid(frm).EditingControl.Text = "=(1+2"
+            lstMessages = AnswerMessageBox(DialogResult.OK, Sub() Grid(frm).CurrentCell = Grid(frm)("摘要", intRow))
+            Assert.Equal({New clsCalc("(1+2").ErrorMessage}, lstMessages)
+            Assert.True(Grid(frm).IsCurrentCellInEditMode)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EscapeDropsNewRow()
+        Using frm = OpenSampleBook()
+            frm.cmdNew.PerformClick()
+            Dim intRow = Grid(frm).Rows.Count - 1
+            EditCell(Grid(frm), intRow, "摘要", "x")
+            Grid(frm).CancelEdit()
+            CallMethod(Grid(frm), "ProcessDialogKey", Keys.Escape)
+            Grid(frm).CurrentCell = Grid(frm)(0, 0)
+
+            Assert.Equal(3, Grid(frm).Rows.Count)
+            Assert.Equal(4, g_objDataMng.TorihikiTable.Rows.Count)
+            Assert.Equal("編集をキャンセルしました。", frm.lblInfo.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EditedTransactionIsStoredAndBalancesFollow()
+        Using frm = OpenSampleBook()
+            EditCell(Grid(frm), RowOf(frm, "T000001"), "出金", "1500")
+            Grid(frm).CurrentCell = Grid(frm)(0, RowOf(frm, "T000004"))
+
+            Assert.Equal(1500D, CDec(g_objDataMng.TorihikiMeisaiTable.Rows.Find({"T000001", 1})("KINGAKU")))
+            Assert.Equal(7700D, Balance("T000004"))
+            Assert.Equal("7,700", Cell(frm, "T000004", "残高"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeletedTransactionsLeaveListAndBalancesFollow()
+        Using frm = OpenSampleBook()
+            Grid(frm).ClearSelection()
+            Grid(frm).Rows(RowOf(frm, "T000001")).Selected = True
+            Dim lstMessages = AnswerMessageBox(DialogResult.Yes, Sub() frm.cmdDel.PerformClick())
+            Assert.Equal({"選択されているデータ（1行）を削除します。よろしいですか。"}, lstMessages)
+
+            Assert.Equal("1", g_objDataMng.TorihikiTable.Rows.Find("T000001")("DELETE_FLAG"))
+            Assert.Equal(-1, RowOf(frm, "T000001"))
+            Assert.Equal(9200D, Balance("T000004"))
+            Assert.Equal("9,200", Cell(frm, "T000004", "残高"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MovedRowChangesSameDayBalances()
+        Using frm = OpenSampleBook()
+            Grid(frm).CurrentCell = Grid(frm)(0, RowOf(frm, "T000002"))
+            frm.cmdSeqMin.PerformClick()
+
+            Assert.Equal(1, g_objDataMng.TorihikiTable.Rows.Find("T000002")("SEQ"))
+            Assert.Equal(2, g_objDataMng.TorihikiTable.Rows.Find("T000001")("SEQ"))
+            Assert.Equal("10,000", Cell(frm, "T000002", "残高"))
+            Assert.Equal("8,800", Cell(frm, "T000001", "残高"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub TopSkipsSameDayRowHiddenByDataKind()
+        Using frm = OpenSampleBook()
+            g_objDataMng.TorihikiTable.Rows.Find("T000001")("DATA_KIND") = "2"
+            frm.cmbDataKind.SelectedIndex = 1
+            frm.cmdSearch.PerformClick()
+            Grid(frm).CurrentCell = Grid(frm)(0, RowOf(frm, "T000002"))
+            frm.cmdSeqTop.PerformClick()
+
+            Assert.Equal(1, g_objDataMng.TorihikiTable.Rows.Find("T000002")("SEQ"))
+            Assert.Equal(2, g_objDataMng.TorihikiTable.Rows.Find("T000001")("SEQ"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub SelectionShowsTotals()
+        Using frm = OpenSampleBook()
+            Grid(frm).ClearSelection()
+            Grid(frm).Rows(RowOf(frm, "T000001")).Selected = True
+            Grid(frm).Rows(RowOf(frm, "T000002")).Selected = True
+            Assert.Equal("入金計：10,000 出金計：1,200　合計：8,800", frm.stbInfo1.Text)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub MultiDetailTextLeavesOutDeletedLines()
+        Using frm = OpenSampleBook()
+            g_objDataMng.TorihikiMeisaiTable.Rows.Add("T000004", 3, 3, New Date(Now.Year, 1, 12), "H001", "", "100", 100D, Nothing, Nothing, Nothing, Nothing, "0")
+            g_objDataMng.TorihikiMeisaiTable.Rows.Find({"T000004", 2})("DELETE_FLAG") = "1"
+            Search(frm).UpAllBalance()
+            frm.cmdSearch.PerformClick()
+
+            Dim objRow = Search(frm).DispSimTorihikiView(RowOf(frm, "T000004"))
+            Assert.Equal("食費", objRow("費目"))
+            Assert.Equal("食費:500" & vbCrLf & "食費:100", objRow("複数明細用テキスト"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ReceiptButtonSaysWhenThereIsNone()
+        Using frm = OpenSampleBook()
+            Dim intRow = RowOf(frm, "T000001")
+            Dim lstMessages = AnswerMessageBox(DialogResult.OK, Sub() CallMethod(frm, "dgvTorihiki_CellContentClick", Grid(frm), New DataGridViewCellEventArgs(Grid(frm).Columns("ﾚｼｰﾄ").Index, intRow)))
+            Assert.Equal({"レシートファイルがありません"}, lstMessages)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ClosingWithChangesCanBeCancelled()
+        Using frm = OpenSampleBook()
+            Search(frm).DeleteTorihiki(RowOf(frm, "T000001"))
+            AnswerMessageBox(DialogResult.Cancel, Sub() frm.Close())
+            Assert.True(frm.Visible)
+            Assert.NotNull(g_objDataMng)
+        End Using
+    End Sub
+
+End Class

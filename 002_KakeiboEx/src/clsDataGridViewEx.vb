@@ -8,11 +8,37 @@ Public Class clsDataGridViewEx
 
     ' Mono's DataGridView raises no RowValidating or RowValidated, raises CellValidated before it
     ' commits the edited value, and takes IsCurrentRowDirty from the current cell only. Under Mono
-    ' this grid raises the row events when the current row is left and CellValidated after the
+    ' this grid raises the row events when the user or the code moves to another row (not when
+    ' Mono moves the current cell while the bound list changes) and CellValidated after the
     ' commit, and keeps the row's dirty state, as the screens' handlers expect.
     Private ReadOnly blnMono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
     Private blnRowDirty As Boolean
     Private objPendingValidated As DataGridViewCellEventArgs
+    Private blnUserMove As Boolean
+    Private blnValidating As Boolean
+
+    Public Shadows Property CurrentCell() As DataGridViewCell
+        Get
+            Return MyBase.CurrentCell
+        End Get
+        Set(ByVal value As DataGridViewCell)
+            blnUserMove = True
+            Try
+                MyBase.CurrentCell = value
+            Finally
+                blnUserMove = False
+            End Try
+        End Set
+    End Property
+
+    Protected Overrides Sub OnMouseDown(ByVal e As MouseEventArgs)
+        blnUserMove = True
+        Try
+            MyBase.OnMouseDown(e)
+        Finally
+            blnUserMove = False
+        End Try
+    End Sub
 
     Public Shadows ReadOnly Property IsCurrentCellDirty() As Boolean
         Get
@@ -37,7 +63,7 @@ Public Class clsDataGridViewEx
 
     Protected Overrides Sub OnCellValueChanged(ByVal e As DataGridViewCellEventArgs)
         MyBase.OnCellValueChanged(e)
-        If blnMono AndAlso CurrentCell IsNot Nothing AndAlso e.RowIndex = CurrentCell.RowIndex Then
+        If blnMono AndAlso IsCurrentCellInEditMode AndAlso e.RowIndex = CurrentCell.RowIndex Then
             blnRowDirty = True
             RaisePendingValidated()
         End If
@@ -57,7 +83,9 @@ Public Class clsDataGridViewEx
     End Sub
 
     Protected Overrides Function SetCurrentCellAddressCore(ByVal columnIndex As Integer, ByVal rowIndex As Integer, ByVal setAnchorCellAddress As Boolean, ByVal validateCurrentCell As Boolean, ByVal throughMouseClick As Boolean) As Boolean
-        If blnMono AndAlso CurrentCell IsNot Nothing AndAlso rowIndex <> CurrentCell.RowIndex AndAlso Not ValidateCurrentRow() Then
+        Dim blnValidate As Boolean = blnUserMove
+        blnUserMove = False
+        If blnMono AndAlso blnValidate AndAlso CurrentCell IsNot Nothing AndAlso rowIndex <> CurrentCell.RowIndex AndAlso Not ValidateCurrentRow() Then
             Return False
         End If
         Return MyBase.SetCurrentCellAddressCore(columnIndex, rowIndex, setAnchorCellAddress, validateCurrentCell, throughMouseClick)
@@ -74,17 +102,33 @@ Public Class clsDataGridViewEx
     ''' Mono only: ends the cell edit, then raises RowValidating and, unless cancelled, RowValidated.
     ''' </summary>
     Private Function ValidateCurrentRow() As Boolean
-        If IsCurrentCellInEditMode AndAlso Not EndEdit() Then
-            Return False
+        If blnValidating Then
+            Return True
         End If
-        Dim objArgs As New DataGridViewCellCancelEventArgs(CurrentCell.ColumnIndex, CurrentCell.RowIndex)
-        OnRowValidating(objArgs)
-        If objArgs.Cancel Then
-            Return False
-        End If
-        OnRowValidated(New DataGridViewCellEventArgs(objArgs.ColumnIndex, objArgs.RowIndex))
-        blnRowDirty = False
-        Return True
+        blnValidating = True
+        Try
+            If IsCurrentCellInEditMode AndAlso Not EndEdit() Then
+                Return False
+            End If
+            ' As in .NET the bound row stays in its edit while it is validated, so changes made by
+            ' the handlers reach the list (its filter and sort) only when the row is left.
+            Dim objRowView = TryCast(CurrentRow.DataBoundItem, DataRowView)
+            If objRowView IsNot Nothing Then objRowView.BeginEdit()
+            Try
+                Dim objArgs As New DataGridViewCellCancelEventArgs(CurrentCell.ColumnIndex, CurrentCell.RowIndex)
+                OnRowValidating(objArgs)
+                If objArgs.Cancel Then
+                    Return False
+                End If
+                OnRowValidated(New DataGridViewCellEventArgs(objArgs.ColumnIndex, objArgs.RowIndex))
+                blnRowDirty = False
+                Return True
+            Finally
+                If objRowView IsNot Nothing Then objRowView.EndEdit()
+            End Try
+        Finally
+            blnValidating = False
+        End Try
     End Function
 
     <System.Security.Permissions.UIPermissionAttribute(System.Security.Permissions.SecurityAction.LinkDemand, Window:=System.Security.Permissions.UIPermissionWindow.AllWindows)> _
@@ -92,6 +136,15 @@ Public Class clsDataGridViewEx
         ' Esc outside a cell edit drops the row's changes, as the row edit is cancelled.
         If blnMono AndAlso keyData = Keys.Escape AndAlso Not IsCurrentCellInEditMode Then
             blnRowDirty = False
+        End If
+        ' Keys move the current cell as the user does: the call is made again with the flag set.
+        If blnMono AndAlso Not blnUserMove Then
+            blnUserMove = True
+            Try
+                Return ProcessDialogKey(keyData)
+            Finally
+                blnUserMove = False
+            End Try
         End If
         ' In the last column Enter keeps its default handling; modifiers are masked off, so Enter
         ' with Shift or Ctrl counts too.
@@ -105,6 +158,14 @@ Public Class clsDataGridViewEx
     <System.Security.Permissions.SecurityPermissionAttribute(System.Security.Permissions.SecurityAction.LinkDemand, _
                                                               Flags:=System.Security.Permissions.SecurityPermissionFlag.UnmanagedCode)> _
     Protected Overrides Function ProcessDataGridViewKey(ByVal e As System.Windows.Forms.KeyEventArgs) As Boolean
+        If blnMono AndAlso Not blnUserMove Then
+            blnUserMove = True
+            Try
+                Return ProcessDataGridViewKey(e)
+            Finally
+                blnUserMove = False
+            End Try
+        End If
         ' Same rule for Enter arriving as a grid key event rather than as a dialog key.
         If Me.CurrentCell IsNot Nothing AndAlso _
            (e.KeyCode = Keys.Enter And Me.CurrentCell.ColumnIndex < ColumnCount - 1) Then

@@ -650,7 +650,7 @@ Public Class frmTorihikiDetail
             ' データグリッドのセルから値を取得し、文字列に追加
             objCell = dgvTorihikiMeisai.CurrentCell
             '3.1出金、入金の場合の金額
-            If dgvTorihikiMeisai.CurrentCell.OwningColumn.Name = "入金" Or dgvTorihikiMeisai.CurrentCell.OwningColumn.Name = "出金" Then
+            If objCell.IsInEditMode AndAlso (dgvTorihikiMeisai.CurrentCell.OwningColumn.Name = "入金" Or dgvTorihikiMeisai.CurrentCell.OwningColumn.Name = "出金") Then
                 If Not IsDBNull(objTorihikiMeisai.TorihikiMeisaiView.Item(objTorihikiMeisai.EditingRowIndex)("費目タイプ")) Then
                     '費目タイプ取得
                     strHimokuType = objTorihikiMeisai.TorihikiMeisaiView.Item(objTorihikiMeisai.EditingRowIndex)("費目タイプ")
@@ -874,7 +874,10 @@ Public Class frmTorihikiDetail
                 ' on row positions the earlier ones may change.
                 For ix = 0 To dgvTorihikiMeisai.SelectedRows.Count - 1
                     '選択されたテーブル行取得
-                    SelectMeisai(ix) = objTorihikiMeisai.TorihikiMeisaiView.Item(dgvTorihikiMeisai.SelectedRows.Item(ix).Index)("明細番号")
+                    ' A line not yet numbered is passed as -1, which DeleteTorihikiMeisai takes as the
+                    ' unnumbered line.
+                    Dim objMeisaiNo As Object = objTorihikiMeisai.TorihikiMeisaiView.Item(dgvTorihikiMeisai.SelectedRows.Item(ix).Index)("明細番号")
+                    SelectMeisai(ix) = If(IsDBNull(objMeisaiNo), "-1", objMeisaiNo)
                 Next
                 For ix = 0 To SelectMeisai.Length - 1
                     '削除フラグを立てる
@@ -923,7 +926,7 @@ Public Class frmTorihikiDetail
     End Sub
 
     '取引明細　日付入力用のテキストボックス変更イベント
-    Private Sub txtDate_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub txtDate_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dtpShiharaiDate.ValueChanged
         g_objLog.Write("txtDate_TextChanged", "I", "■イベント：取引日付、支払日変更が開始")
         '変更フラグをON
         blnModifyFlag = True
@@ -965,14 +968,12 @@ Public Class frmTorihikiDetail
                     Me.Invoke(New SetTorihikiMeisaiInfo(AddressOf DispStatusBarMessage))
                     Me.Refresh()
                 End While
-                ' Returning here skips the reset of the progress bar and status text below, and
-                ' the mode "2" DataUpdateFlag update.
-                Exit Sub
             Else
                 '全ての行の費目を順番に更新
                 dgvTorihikiMeisai.ClearSelection()
 
-                For ix = 0 To dgvTorihikiMeisai.Rows.Count - 1
+                ' From the last row: under a category filter each updated row leaves the grid.
+                For ix = dgvTorihikiMeisai.Rows.Count - 1 To 0 Step -1
                     g_objLog.Write("cmdUpHimoku_Click", "I", "--" & ix + 1 & "件目更新")
 
                     ' dataGridViewComboBox is set by EditingControlShowing during BeginEdit. This

@@ -437,7 +437,7 @@ Public Class clsTorihikiDetail
             myDataRow.Item("金額入力値") = myResult.TM("KINGAKU_INPUT_VALUE")
 
             Dim dtHimokuMaster_Order As DataTable
-            dtHimokuMaster_Order = objMaster(CStr(Me.objKouzaCode))
+            dtHimokuMaster_Order = objMaster(CStr(myResult.T("KOUZA_CODE")))
             For intCount As Integer = 0 To dtHimokuMaster_Order.Rows.Count - 1
                 If dtHimokuMaster_Order(intCount).Item("HIMOKU_CODE") = myResult.HM("HIMOKU_CODE") Then
                     ' The index is a position in objMaster's row list for the account.
@@ -465,10 +465,10 @@ Public Class clsTorihikiDetail
             intDisplayNo = intDisplayNo + 1
         Next
 
-        ' After the loop intDisplayNo is the loaded line count plus one; e.g. 3 lines give 4, and
-        ' the first line added later gets 5 in CheckTorihikiMeisaiValue.
+        ' The highest line number of the entry, deleted lines included, so a line added later gets
+        ' a number no other line of the entry has.
         If strMode = "1" Then
-            intMaxMeisaiNo = intDisplayNo
+            intMaxMeisaiNo = NzInt(g_objDataMng.TorihikiMeisaiTable.Compute("MAX(MEISAI_NO)", "TORIHIKI_NO='" & strTorihikiNo & "'"))
         End If
 
         ' In modify mode the view can hold lines of many entries, so the header fields are cleared
@@ -542,29 +542,34 @@ Public Class clsTorihikiDetail
 
         blnProcessing = True
 
-        For Idx As Integer = 0 To dvTorihikiMeisaiView.Count - 1
+        ' The rows are taken first: under a category filter each updated row leaves the view.
+        Dim lstRows = dvTorihikiMeisaiView.Cast(Of DataRowView).Select(Function(v) v.Row).ToList()
+        For Idx As Integer = 0 To lstRows.Count - 1
             ' Percent done, e.g. the 3rd of 4 lines gives 75.
-            intProgress = CShort((Idx + 1) / dvTorihikiMeisaiView.Count * 100)
+            intProgress = CShort((Idx + 1) / lstRows.Count * 100)
+            Dim objRow As DataRow = lstRows(Idx)
+            ' In mode "2" the line's own entry, and so its account, is loaded first.
+            If strMode = "2" Then Me.EditingRowIndex = Idx
 
-            dvTorihikiMeisaiView.Item(Idx).Item("費目") = myHimokuMasterRow.Item("HIMOKU_NAME")
+            objRow.Item("費目") = myHimokuMasterRow.Item("HIMOKU_NAME")
 
             ' Switching between an income type (2, 4) and an expense type (1, 3) moves the amount
             ' to the other column; e.g. 入金 1,000 under type 2 becomes 出金 1,000 under type 1.
-            If dvTorihikiMeisaiView.Item(Idx).Item("費目タイプ") = "2" And myHimokuMasterRow.Item("TYPE") = "1" Or _
-                dvTorihikiMeisaiView.Item(Idx).Item("費目タイプ") = "2" And myHimokuMasterRow.Item("TYPE") = "3" Or _
-                dvTorihikiMeisaiView.Item(Idx).Item("費目タイプ") = "4" And myHimokuMasterRow.Item("TYPE") = "1" Or _
-                dvTorihikiMeisaiView.Item(Idx).Item("費目タイプ") = "4" And myHimokuMasterRow.Item("TYPE") = "3" Then
-                dvTorihikiMeisaiView.Item(Idx).Item("出金") = dvTorihikiMeisaiView.Item(Idx).Item("入金")
-                dvTorihikiMeisaiView.Item(Idx).Item("入金") = 0
-            ElseIf dvTorihikiMeisaiView.Item(Idx).Item("費目タイプ") = "1" And myHimokuMasterRow.Item("TYPE") = "2" Or _
-                dvTorihikiMeisaiView.Item(Idx).Item("費目タイプ") = "1" And myHimokuMasterRow.Item("TYPE") = "4" Or _
-                dvTorihikiMeisaiView.Item(Idx).Item("費目タイプ") = "3" And myHimokuMasterRow.Item("TYPE") = "2" Or _
-                dvTorihikiMeisaiView.Item(Idx).Item("費目タイプ") = "3" And myHimokuMasterRow.Item("TYPE") = "4" Then
-                dvTorihikiMeisaiView.Item(Idx).Item("入金") = dvTorihikiMeisaiView.Item(Idx).Item("出金")
-                dvTorihikiMeisaiView.Item(Idx).Item("出金") = 0
+            If objRow.Item("費目タイプ") = "2" And myHimokuMasterRow.Item("TYPE") = "1" Or _
+                objRow.Item("費目タイプ") = "2" And myHimokuMasterRow.Item("TYPE") = "3" Or _
+                objRow.Item("費目タイプ") = "4" And myHimokuMasterRow.Item("TYPE") = "1" Or _
+                objRow.Item("費目タイプ") = "4" And myHimokuMasterRow.Item("TYPE") = "3" Then
+                objRow.Item("出金") = objRow.Item("入金")
+                objRow.Item("入金") = 0
+            ElseIf objRow.Item("費目タイプ") = "1" And myHimokuMasterRow.Item("TYPE") = "2" Or _
+                objRow.Item("費目タイプ") = "1" And myHimokuMasterRow.Item("TYPE") = "4" Or _
+                objRow.Item("費目タイプ") = "3" And myHimokuMasterRow.Item("TYPE") = "2" Or _
+                objRow.Item("費目タイプ") = "3" And myHimokuMasterRow.Item("TYPE") = "4" Then
+                objRow.Item("入金") = objRow.Item("出金")
+                objRow.Item("出金") = 0
             End If
-            dvTorihikiMeisaiView.Item(Idx).Item("費目タイプ") = myHimokuMasterRow.Item("TYPE")
-            dvTorihikiMeisaiView.Item(Idx).Item("費目コード") = myHimokuMasterRow.Item("HIMOKU_CODE")
+            objRow.Item("費目タイプ") = myHimokuMasterRow.Item("TYPE")
+            objRow.Item("費目コード") = myHimokuMasterRow.Item("HIMOKU_CODE")
 
             '口座に対する費目の選択するコンボボックスの位置も更新する。
             Dim myResults = From HM In objMaster(CStr(objKouzaCode)) _
@@ -574,11 +579,11 @@ Public Class clsTorihikiDetail
             Dim intHimokuIndex As Integer = 0
             For Each myResult In myResults
                 If myResult.Item("HIMOKU_CODE") = Me.strSetUpdateAllHimokuCode Then
-                    dvTorihikiMeisaiView.Item(Idx).Item("費目選択インデックス") = intHimokuIndex
+                    objRow.Item("費目選択インデックス") = intHimokuIndex
                 End If
                 intHimokuIndex = intHimokuIndex + 1
             Next
-            dvTorihikiMeisaiView.Item(Idx).Item("新規変更削除フラグ") = "U"
+            objRow.Item("新規変更削除フラグ") = "U"
 
             '即反映
             If strMode = "2" Then
@@ -642,6 +647,11 @@ Public Class clsTorihikiDetail
             lngEndIdx = intEditingRowIndex
         End If
 
+
+        ' Lines flagged D are hidden by the view's filter, so they are taken from the table.
+        For Each objDeleted As DataRow In dtTorihikiMeisai.Select("新規変更削除フラグ = 'D'")
+            g_objDataMng.TorihikiMeisaiTable.Select("TORIHIKI_NO='" & strTorihikiNo & "' AND MEISAI_NO = " & objDeleted.Item("明細番号"))(0).Item("DELETE_FLAG") = "1"
+        Next
 
         For Idx As Long = lngStartIdx To lngEndIdx
             If dvTorihikiMeisaiView.Item(Idx).Item("新規変更削除フラグ") = "N" Then
@@ -758,19 +768,12 @@ Public Class clsTorihikiDetail
         End If
 
         ' A line never saved is removed outright. A saved one stays in the table flagged D, hidden
-        ' by the filter, and its shared row gets DELETE_FLAG "1" at once.
+        ' by the filter; UpTorihikiData gives its shared row DELETE_FLAG "1".
         If myDataRow.Item("新規変更削除フラグ") = "N" Then
             dtTorihikiMeisai.Rows.Remove(myDataRow)
         Else
             myDataRow.Item("新規変更削除フラグ") = "D"
-            g_objDataMng.TorihikiMeisaiTable.Select("TORIHIKI_NO='" & strTorihikiNo & "' AND MEISAI_NO=" & p_intMeisaiNo)(0).Item("DELETE_FLAG") = "1"
         End If
-        ' The view is replaced, so any caller holding the earlier TorihikiMeisaiView must read the
-        ' property again. The filter is carried over and the sort set again.
-        Dim strRowFilter As String = Me.dvTorihikiMeisaiView.RowFilter
-        Me.dvTorihikiMeisaiView = New DataView(dtTorihikiMeisai)
-        Me.dvTorihikiMeisaiView.RowFilter = strRowFilter
-        Me.dvTorihikiMeisaiView.Sort = c_strSort
 
         ' 削除時は一連のSEQを採番する
         For Idx As Long = 0 To dvTorihikiMeisaiView.Count - 1
@@ -794,22 +797,19 @@ Public Class clsTorihikiDetail
         ' Sorted on 順番 so Idx + 1 and Idx - 1 are the neighbours by 順番. Only lines flagged D are
         ' left out, whatever category filter the main view carries.
         dvHenkosaki.Sort = "順番"
+        ' The line's position in 順番 order; 順番 itself need not run 1..n (a first line may be 0).
+        Dim intPos As Integer
+        For intPos = 0 To dvHenkosaki.Count - 1
+            If dvHenkosaki.Item(intPos).Row Is dvTorihikiMeisaiView.Item(p_intIndex).Row Then Exit For
+        Next
         ' 総件数が1件以下・先頭行を上へ・最終行を下には処理しない
-        If Not (dvHenkosaki.Count <= 1 Or (p_strUpDown = "UP" And dvHenkosaki.Count = intSeq) Or (p_strUpDown = "DOWN" And intSeq = 1)) Then
-            ' UP swaps with the line holding the next higher 順番 and DOWN with the next lower, so
-            ' with numbering 1..n the last line never goes UP and the first never goes DOWN.
-            For Idx As Integer = 0 To dvHenkosaki.Count - 1
-                If dvHenkosaki.Item(Idx).Item("順番") = intSeq Then
-
-                    If p_strUpDown = "UP" Then
-                        dvHenkosaki.Item(Idx).Item("順番") = dvHenkosaki.Item(Idx + 1).Item("順番")
-                        dvHenkosaki.Item(Idx + 1).Item("順番") = intSeq
-                    ElseIf p_strUpDown = "DOWN" Then
-                        dvHenkosaki.Item(Idx).Item("順番") = dvHenkosaki.Item(Idx - 1).Item("順番")
-                        dvHenkosaki.Item(Idx - 1).Item("順番") = intSeq
-                    End If
-                End If
-            Next
+        If Not (dvHenkosaki.Count <= 1 Or (p_strUpDown = "UP" And intPos = dvHenkosaki.Count - 1) Or (p_strUpDown = "DOWN" And intPos = 0)) Then
+            ' UP swaps with the next line in 順番 order and DOWN with the previous one. Both rows
+            ' are taken before the first assignment re-sorts the view.
+            Dim objRow As DataRow = dvHenkosaki.Item(intPos).Row
+            Dim objOther As DataRow = dvHenkosaki.Item(If(p_strUpDown = "UP", intPos + 1, intPos - 1)).Row
+            objRow.Item("順番") = objOther.Item("順番")
+            objOther.Item("順番") = intSeq
 
             '実処理部分
             SetSortCtrlNo()
@@ -1058,8 +1058,8 @@ Public Class clsTorihikiDetail
         Else
             ' Resolves the category code from the selected position, the same mapping
             ' UpTorihikiData uses.
-            dvTorihikiMeisaiView.Item(intEditingRowIndex).Item("費目コード") = objMaster(CStr(objKouzaCode)).Rows(dvTorihikiMeisaiView.Item(intEditingRowIndex).Item("費目選択インデックス")).Item("HIMOKU_CODE")
             dvTorihikiMeisaiView.Item(intEditingRowIndex).Item("取引番号") = strTorihikiNo
+            dvTorihikiMeisaiView.Item(intEditingRowIndex).Item("費目コード") = objMaster(CStr(objKouzaCode)).Rows(dvTorihikiMeisaiView.Item(intEditingRowIndex).Item("費目選択インデックス")).Item("HIMOKU_CODE")
             Return False
         End If
 

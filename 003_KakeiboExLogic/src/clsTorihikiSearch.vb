@@ -577,7 +577,8 @@ Public Class clsTorihikiSearch
         g_objSumBalance.UpBalance(objTorihikiDetail.KouzaCode, strMinDate)
 
         '明細数を更新
-        dtSimTorihiki.Select("取引番号='" & objTorihikiDetail.TorihikiNo & "'")(0).Item("明細数") = objTorihikiDetail.TorihikiMeisaiView.Count
+        ' The row is found by its number (the list row may be in its edit, so not by Select).
+        dtSimTorihiki.Rows.Cast(Of DataRow).First(Function(r) r.Item("取引番号").Equals(objTorihikiDetail.TorihikiNo)).Item("明細数") = objTorihikiDetail.TorihikiMeisaiView.Count
     End Sub
 
     ''' <summary>

@@ -6,19 +6,8 @@ Imports KakeiboExLogic
 ''' </summary>
 Public Class MainScreenTest
 
-    Private Function Grid(ByVal p_frm As KakeiboEx.frmMain) As DataGridView
+    Private Function Grid(ByVal p_frm As KakeiboEx.frmMain) As KakeiboEx.clsDataGridViewEx
         Return p_frm.dgvTorihiki
-    End Function
-
-    Private Function RowOf(ByVal p_frm As KakeiboEx.frmMain, ByVal p_strNo As String) As Integer
-        For Each dgr As DataGridViewRow In Grid(p_frm).Rows
-            If CStr(dgr.Cells("取引番号").Value) = p_strNo Then Return dgr.Index
-        Next
-        Return -1
-    End Function
-
-    Private Function Cell(ByVal p_frm As KakeiboEx.frmMain, ByVal p_strNo As String, ByVal p_strColumn As String) As String
-        Return CStr(Grid(p_frm).Rows(RowOf(p_frm, p_strNo)).Cells(p_strColumn).Value)
     End Function
 
     Private Function Balance(ByVal p_strNo As String) As Decimal

@@ -52,12 +52,26 @@ Module TestHelper
         Return frm
     End Function
 
+    ''' <summary>
+    ''' 主画面の一覧で取引番号の行の位置（無ければ-1）
+    ''' </summary>
+    Public Function RowOf(ByVal p_frm As KakeiboEx.frmMain, ByVal p_strNo As String) As Integer
+        For Each dgr As DataGridViewRow In p_frm.dgvTorihiki.Rows
+            If CStr(dgr.Cells("取引番号").Value) = p_strNo Then Return dgr.Index
+        Next
+        Return -1
+    End Function
+
+    Public Function Cell(ByVal p_frm As KakeiboEx.frmMain, ByVal p_strNo As String, ByVal p_strColumn As String) As String
+        Return CStr(p_frm.dgvTorihiki.Rows(RowOf(p_frm, p_strNo)).Cells(p_strColumn).Value)
+    End Function
+
     Public Function Search(ByVal p_frm As KakeiboEx.frmMain) As clsTorihikiSearch
         Return CType(GetField(p_frm, "objTorihikiSearch"), clsTorihikiSearch)
     End Function
 
     ''' <summary>
-    ''' p_actionの間に開いたモーダル画面（メッセージボックスを含む）をp_handlerに渡す
+    ''' p_actionの間に開いたモーダル画面（メッセージボックスを含む）をp_handlerで操作する
     ''' </summary>
     Public Sub WithDialogs(ByVal p_handler As Action(Of Form), ByVal p_action As Action)
         Dim lstSeen As New List(Of Form)
@@ -66,7 +80,8 @@ Module TestHelper
                                  For Each frm As Form In Application.OpenForms.Cast(Of Form).ToList()
                                      If frm.Modal AndAlso frm.Visible AndAlso Not lstSeen.Contains(frm) Then
                                          lstSeen.Add(frm)
-                                         p_handler(frm)
+                                         ' 画面の操作がさらにモーダル画面を開いてもタイマーが止まらないよう、後で実行する
+                                         frm.BeginInvoke(p_handler, frm)
                                          Exit For
                                      End If
                                  Next
@@ -99,8 +114,10 @@ Module TestHelper
     ''' <summary>
     ''' 利用者と同じくセルを編集する（コンボは位置、日付は日付、他は文字）。確定は次のセルへ移った時
     ''' </summary>
-    Public Sub EditCell(ByVal p_dgv As DataGridView, ByVal p_intRow As Integer, ByVal p_strColumn As String, ByVal p_objValue As Object)
+    Public Sub EditCell(ByVal p_dgv As KakeiboEx.clsDataGridViewEx, ByVal p_intRow As Integer, ByVal p_strColumn As String, ByVal p_objValue As Object)
         p_dgv.CurrentCell = p_dgv(p_strColumn, p_intRow)
+        ' 描画で読み取り専用の状態が決まる画面があるので、利用者の操作と同じく描画してから編集する
+        p_dgv.Refresh()
         p_dgv.BeginEdit(True)
         If TypeOf p_dgv.EditingControl Is ComboBox Then
             CType(p_dgv.EditingControl, ComboBox).SelectedIndex = CInt(p_objValue)

@@ -42,8 +42,8 @@ Public Class clsDataGridViewEx
 
     Public Shadows ReadOnly Property IsCurrentCellDirty() As Boolean
         Get
-            Return MyBase.IsCurrentCellDirty OrElse (blnMono AndAlso IsCurrentCellInEditMode AndAlso
-                TypeOf EditingControl Is IDataGridViewEditingControl AndAlso CType(EditingControl, IDataGridViewEditingControl).EditingControlValueChanged)
+            Return MyBase.IsCurrentCellDirty OrElse (blnMono AndAlso IsCurrentCellInEditMode AndAlso TypeOf EditingControl Is IDataGridViewEditingControl AndAlso
+                CStr(CType(EditingControl, IDataGridViewEditingControl).EditingControlFormattedValue) <> CStr(CurrentCell.FormattedValue))
         End Get
     End Property
 
@@ -61,10 +61,18 @@ Public Class clsDataGridViewEx
         End If
     End Sub
 
+    Protected Overrides Sub OnCellValidating(ByVal e As DataGridViewCellValidatingEventArgs)
+        ' Mono commits after this event and reports every commit as a change, so the row counts as
+        ' changed only when the edited text differs here.
+        If blnMono AndAlso IsCurrentCellDirty Then
+            blnRowDirty = True
+        End If
+        MyBase.OnCellValidating(e)
+    End Sub
+
     Protected Overrides Sub OnCellValueChanged(ByVal e As DataGridViewCellEventArgs)
         MyBase.OnCellValueChanged(e)
         If blnMono AndAlso IsCurrentCellInEditMode AndAlso e.RowIndex = CurrentCell.RowIndex Then
-            blnRowDirty = True
             RaisePendingValidated()
         End If
     End Sub

@@ -183,6 +183,8 @@ Public Class frmImport
         '新しい費目の変更
         If myComboControl.SelectedIndex > 0 AndAlso Me.dgvColSet.CurrentRow.Cells(0).Value = "費目" Then
             '費目設定によっては列追加もありうる
+            ' The chosen account decides which categories count as known.
+            myobjImport.KouzaCode = myobjMasterScreenItem.KouzaMaster(cmbKouza.SelectedIndex).Item("KOUZA_CODE")
             Call myobjImport.SetNewHimoku(myComboControl.SelectedIndex)
 
             ' The grid is rebound after each change so it shows the rebuilt NewlyHimoku table.
@@ -288,6 +290,7 @@ Public Class frmImport
         If myobjImport.ErrorMessage <> "" Then
             MsgBox("CSVにエラーデータが存在します。CSVを修正後手順１から実施してください。", MsgBoxStyle.Information, "インポート")
             Me.txtImportRes.Text = myobjImport.ErrorMessage
+            Call SetCtrlEnable()
             Return
         End If
         MsgBox("インポート処理が完了しました。", MsgBoxStyle.Information, "インポート")

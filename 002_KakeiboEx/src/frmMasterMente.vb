@@ -418,6 +418,8 @@ Next01:
                     End If
                     '処理：編集終了として設定
                     myobjMasterMente.EditingIndex = -1
+                    '処理：更新可能に設定
+                    myobjMasterMente.UpdatePossible = True
                 End If
 
             ElseIf myobjMasterMente.EditingMaster = "HIMOKU" Then
@@ -471,6 +473,8 @@ Next01:
                 myobjMasterMente.SetKouzaMasterSortCtrlNo()
                 '「使用限定口座」を口座マスタ登録状況に併せて構成する
                 SetUseOnlyKouzaComboboxItem()
+                '費目マスタの使用限定口座名を口座マスタに併せる
+                myobjMasterMente.RereadHimokuAftUpKouza()
             ElseIf myobjMasterMente.EditingMaster = "HIMOKU" Then
                 '処理：費目マスタの更新
                 myobjMasterMente.UpHimokuMasterData()

@@ -72,6 +72,9 @@ Public Class frmSummary
         myObjSummary.YoteiMiketuTaisyou = chkYoteiMiketuTaisyou.Checked
 
         myObjSummary.ExeSummary()
+        ' The table's columns are built anew; binding again lets the grid (under Mono too) show them.
+        dgvSummary.DataSource = Nothing
+        dgvSummary.DataSource = myObjSummary.SummaryResTable
 
         'カラムのスタイル（データを表示する前にセットできる）
         Dim i As Int16

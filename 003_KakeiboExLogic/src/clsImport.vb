@@ -369,7 +369,7 @@ Public Class clsImport
                                    Or HM.Field(Of String)("USE_ONLY_KOUZA_CODE") = strKouzaCode _
                                    Or HM.Field(Of String)("USE_ONLY_KOUZA_CODE") = "") _
                                    Select HM.Field(Of String)("HIMOKU_NAME")).Contains(T.Field(Of String)("列" & p_intCsvColNo)) _
-                        And Not (blnIsHeadFirstLine = True And T.Field(Of Int64)("行番号") = 1 Or blnIsHeadFirstLine = False) _
+                        And Not (blnIsHeadFirstLine = True And T.Field(Of Int64)("行番号") = 1) _
                         Select T.Field(Of String)("列" & p_intCsvColNo) Distinct
 
         ' The list is rebuilt on each call, so types chosen earlier are lost.

@@ -40,6 +40,16 @@ Public Class clsDataGridViewEx
         End Try
     End Sub
 
+    Protected Overrides Sub OnMouseUp(ByVal e As MouseEventArgs)
+        MyBase.OnMouseUp(e)
+        ' Mono opens no cell's own context menu, such as the row-header menu.
+        Dim objHit = HitTest(e.X, e.Y)
+        If blnMono AndAlso e.Button = MouseButtons.Right AndAlso objHit.RowIndex >= 0 Then
+            Dim objCell As DataGridViewCell = If(objHit.ColumnIndex < 0, Rows(objHit.RowIndex).HeaderCell, Me(objHit.ColumnIndex, objHit.RowIndex))
+            If objCell.ContextMenuStrip IsNot Nothing Then objCell.ContextMenuStrip.Show(Me, e.Location)
+        End If
+    End Sub
+
     Public Shadows ReadOnly Property IsCurrentCellDirty() As Boolean
         Get
             Return MyBase.IsCurrentCellDirty OrElse (blnMono AndAlso IsCurrentCellInEditMode AndAlso TypeOf EditingControl Is IDataGridViewEditingControl AndAlso
@@ -93,6 +103,11 @@ Public Class clsDataGridViewEx
     Protected Overrides Function SetCurrentCellAddressCore(ByVal columnIndex As Integer, ByVal rowIndex As Integer, ByVal setAnchorCellAddress As Boolean, ByVal validateCurrentCell As Boolean, ByVal throughMouseClick As Boolean) As Boolean
         Dim blnValidate As Boolean = blnUserMove
         blnUserMove = False
+        ' A move made by Mono itself follows a change of the bound list: the edit would be written
+        ' to whichever row now holds the old position, so it is dropped.
+        If blnMono AndAlso Not blnValidate AndAlso IsCurrentCellInEditMode Then
+            CancelEdit()
+        End If
         If blnMono AndAlso blnValidate AndAlso CurrentCell IsNot Nothing AndAlso rowIndex <> CurrentCell.RowIndex AndAlso Not ValidateCurrentRow() Then
             Return False
         End If

@@ -77,6 +77,8 @@ Public Class DetailTest
             Assert.Equal("H004", Meisai("T000005", 2)("HIMOKU_CODE"))
             Assert.Equal(2, g_objDataMng.TorihikiMeisaiTable.Select("TORIHIKI_NO='T000004'").Length)
             Assert.NotEqual(-1, RowOf(frm, "T000005"))
+            Assert.Equal(New Date(Now.Year, 1, 12), g_objDataMng.TorihikiTable.Rows.Find("T000004")("SHIHARAI_DATE"))
+            Assert.Equal(Now.Year & "/01/12", Cell(frm, "T000004", "支払日"))
         End Using
     End Sub
 

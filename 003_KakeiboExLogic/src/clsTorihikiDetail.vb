@@ -548,7 +548,7 @@ Public Class clsTorihikiDetail
             ' Percent done, e.g. the 3rd of 4 lines gives 75.
             intProgress = CShort((Idx + 1) / lstRows.Count * 100)
             Dim objRow As DataRow = lstRows(Idx)
-            ' In mode "2" the line's own entry, and so its account, is loaded first.
+            ' In mode "2" the line's own entry, and so its account, is loaded first through the setter.
             If strMode = "2" Then Me.EditingRowIndex = Idx
 
             objRow.Item("費目") = myHimokuMasterRow.Item("HIMOKU_NAME")
@@ -587,10 +587,9 @@ Public Class clsTorihikiDetail
 
             '即反映
             If strMode = "2" Then
-                ' In mode "2" each line is written at once through the setter, which first reloads
-                ' the header of that line's entry. In mode "1" lines are only flagged U here and
-                ' written by a later UpTorihikiData.
-                Me.EditingRowIndex = Idx
+                ' In mode "2" each line is written at once, under the header of its entry loaded at
+                ' the top of the loop. In mode "1" lines are only flagged U here and written by a
+                ' later UpTorihikiData.
                 UpTorihikiData()
             End If
         Next

@@ -126,10 +126,11 @@ Public Class clsChart
             Loop
         Else
             strGetType = "MONTH"
-            dtmDate = CDate(strRangeDateFrom)
-            ' Monthly points are stepped from From by whole months while earlier than To. Each
-            ' point is that month's last day, so the balance is taken as of month end.
-            Do While dtmDate < CDate(strRangeDateTo)
+            dtmDate = DateSerial(Year(CDate(strRangeDateFrom)), Month(CDate(strRangeDateFrom)), 1)
+            ' Monthly points are stepped from the first of From's month by whole months up to To,
+            ' so every month the range touches gets one. Each point is that month's last day, so
+            ' the balance is taken as of month end.
+            Do While dtmDate <= CDate(strRangeDateTo)
                 Dim rowDate As DataRow = dtDateTable.NewRow
                 ' The last day of a month is the first of the next month minus one day, which
                 ' handles 28 to 31 day months.

@@ -319,8 +319,10 @@ Public Class clsTrans
         Next
         objTorihikiDetailTrnFrom.TorihikiMeisaiView.Item(0).Item("費目タイプ") = "3"
         objTorihikiDetailTrnFrom.TorihikiMeisaiView.Item(0).Item("順番") = "0"
-        ' No detail number yet, and flag "N" marks the row as new.
+        ' No detail number or line date yet (the date follows this attempt's payment date), and
+        ' flag "N" marks the row as new.
         objTorihikiDetailTrnFrom.TorihikiMeisaiView.Item(0).Item("明細番号") = System.DBNull.Value
+        objTorihikiDetailTrnFrom.TorihikiMeisaiView.Item(0).Item("取引日付") = System.DBNull.Value
         objTorihikiDetailTrnFrom.TorihikiMeisaiView.Item(0).Item("新規変更削除フラグ") = "N"
         '=============================================
 
@@ -345,6 +347,7 @@ Public Class clsTrans
         objTorihikiDetailTrnTo.TorihikiMeisaiView.Item(0).Item("費目タイプ") = "4"
         objTorihikiDetailTrnTo.TorihikiMeisaiView.Item(0).Item("順番") = "0"
         objTorihikiDetailTrnTo.TorihikiMeisaiView.Item(0).Item("明細番号") = System.DBNull.Value
+        objTorihikiDetailTrnTo.TorihikiMeisaiView.Item(0).Item("取引日付") = System.DBNull.Value
         objTorihikiDetailTrnTo.TorihikiMeisaiView.Item(0).Item("新規変更削除フラグ") = "N"
 
         If objTorihikiDetailTrnFrom.CheckTorihikiValue(True) = True Then

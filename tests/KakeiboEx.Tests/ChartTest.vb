@@ -45,6 +45,20 @@ Public Class ChartTest
     End Sub
 
     <Fact>
+    Public Sub MonthlyBalanceChartReachesToDateMonth()
+        Using frmMain = OpenSampleBook()
+            ' 開始日の日が終了日の日より後でも、範囲にかかる月ごとに月末の残高が並ぶ
+            Using frm = OpenChart(frmMain, "残高推移", Now.Year & "/01/10", Now.Year & "/02/05")
+                Dim objCash As Series = frm.chtChart.Series(0)
+                Assert.Equal(2, objCash.Points.Count)
+                Assert.Equal(Now.Year & "/01", objCash.Points(0).XValue)
+                Assert.Equal(Now.Year & "/02", objCash.Points(1).XValue)
+                Assert.Equal(8000.0, objCash.Points(1).YValue)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub BalanceChartFollowsSameDayOrder()
         Using frmMain = OpenSampleBook()
             ' 1/5の2件を入れ替える：給料が先、食費が後なら、その日の残高は8800のまま（途中の10000ではない）

@@ -106,15 +106,24 @@ Public Class DetailTest
     Public Sub TransferMakesLinkedWithdrawalAndDeposit()
         Using frm = OpenSampleBook()
             WithDialogs(Sub(dlg)
-                            Dim frmTrn = CType(dlg, KakeiboEx.frmTrans)
-                            frmTrn.cmbTrnToKouza.SelectedIndex = 1
-                            frmTrn.txtKingaku.Text = "5000"
-                            frmTrn.cmdOk.PerformClick()
+                            If TypeOf dlg Is KakeiboEx.frmTrans Then
+                                Dim frmTrn = CType(dlg, KakeiboEx.frmTrans)
+                                frmTrn.cmbTrnToKouza.SelectedIndex = 1
+                                ' 金額なしで断られた後、金額と日付を直して作成する
+                                frmTrn.txtKingaku.Text = ""
+                                frmTrn.cmdOk.PerformClick()
+                                frmTrn.txtKingaku.Text = "5000"
+                                frmTrn.dtpTransDate.Value = New Date(Now.Year, 1, 3)
+                                frmTrn.cmdOk.PerformClick()
+                            Else
+                                dlg.DialogResult = DialogResult.OK
+                            End If
                         End Sub,
                         Sub() frm.cmbTrans.PerformClick())
 
             Assert.Equal("振替を入力しました。", frm.lblInfo.Text)
-            Dim objFrom = Meisai("T000005", 1)
+            ' 断られた試みで出金側の明細番号1は使われている
+            Dim objFrom = g_objDataMng.TorihikiMeisaiTable.Select("TORIHIKI_NO='T000005'").Single()
             Dim objTo = Meisai("T000006", 1)
             Assert.Equal("K001", g_objDataMng.TorihikiTable.Rows.Find("T000005")("KOUZA_CODE"))
             Assert.Equal("K002", g_objDataMng.TorihikiTable.Rows.Find("T000006")("KOUZA_CODE"))
@@ -125,6 +134,9 @@ Public Class DetailTest
             Assert.Equal("T000005", objTo("TRANS_TORIHIKI_NO"))
             Assert.Equal("K002", objFrom("TRANS_KOUZA_CODE"))
             Assert.Equal("5,000", Cell(frm, "T000005", "出金"))
+            Assert.Equal(New Date(Now.Year, 1, 3), g_objDataMng.TorihikiTable.Rows.Find("T000005")("SHIHARAI_DATE"))
+            Assert.Equal(New Date(Now.Year, 1, 3), objFrom("TORIHIKI_DATE"))
+            Assert.Equal(New Date(Now.Year, 1, 3), objTo("TORIHIKI_DATE"))
         End Using
     End Sub
 

@@ -1585,7 +1585,7 @@ Public Class frmMain
 
         objDirInfo = New System.IO.DirectoryInfo(g_strReceiptFolder)
         If objDirInfo.Exists = True Then
-            System.Diagnostics.Process.Start(g_strReceiptFolder)
+            OpenWithDesktop(g_strReceiptFolder)
         End If
 
     End Sub
@@ -1679,7 +1679,7 @@ Public Class frmMain
                 If wFileInfos.Length > 0 Then
                     Try
                         For Each wFileInfo As FileInfo In wFileInfos
-                            System.Diagnostics.Process.Start(wFileInfo.FullName)
+                            OpenWithDesktop(wFileInfo.FullName)
                             Exit For
                         Next
                     Catch ex As Exception
@@ -1907,7 +1907,7 @@ Public Class frmMain
         End If
 
         Try
-            System.Diagnostics.Process.Start(Application.StartupPath & "\マニュアル.pdf")
+            OpenWithDesktop(Application.StartupPath & "\マニュアル.pdf")
         Catch ex As Exception
             MsgBox("ヘルプ表示エラー", MsgBoxStyle.Exclamation, "エラー")
         End Try

@@ -209,11 +209,46 @@ Public Class MainScreenTest
     End Sub
 
     <Fact>
-    Public Sub ReceiptButtonSaysWhenThereIsNone()
+    Public Sub ReceiptsAndManualOpenOnTheDesktop()
+        ' デスクトップの代わりに、渡されたパスを書き留めるxdg-openをPATHの先頭に置く
+        Dim strDir = IO.Path.Combine(IO.Path.GetTempPath(), "kakeibo_open_" & Guid.NewGuid.ToString("N"))
+        IO.Directory.CreateDirectory(strDir)
+        Dim strOpened = IO.Path.Combine(strDir, "opened.txt")
+        IO.File.WriteAllText(IO.Path.Combine(strDir, "xdg-open"), "#!/bin/sh" & vbLf & "echo ""$1"" >> '" & strOpened & "'" & vbLf)
+        Process.Start("chmod", "+x " & IO.Path.Combine(strDir, "xdg-open")).WaitForExit()
+        Dim strPath = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", strDir & ":" & strPath)
         Using frm = OpenSampleBook()
-            Dim intRow = RowOf(frm, "T000001")
-            Dim lstMessages = AnswerMessageBox(DialogResult.OK, Sub() CallMethod(frm, "dgvTorihiki_CellContentClick", Grid(frm), New DataGridViewCellEventArgs(Grid(frm).Columns("ﾚｼｰﾄ").Index, intRow)))
-            Assert.Equal({"レシートファイルがありません"}, lstMessages)
+            Dim strReceipt = KakeiboEx.g_strReceiptFolder & "\T000001.jpg"
+            IO.File.WriteAllText(strReceipt, "")
+            ' テストではテストホストのフォルダが起動フォルダなので、マニュアルをそこへ置く
+            Dim strManual = IO.Path.Combine(Application.StartupPath, "マニュアル.pdf")
+            IO.File.Copy(IO.Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "マニュアル.pdf"), strManual, True)
+            Try
+                Dim lstMessages = AnswerMessageBox(DialogResult.OK,
+                    Sub()
+                        frm.cmdReceiptFolder.PerformClick()
+                        For Each strNo In {"T000001", "T000002"}
+                            CallMethod(frm, "dgvTorihiki_CellContentClick", Grid(frm), New DataGridViewCellEventArgs(Grid(frm).Columns("ﾚｼｰﾄ").Index, RowOf(frm, strNo)))
+                        Next
+                        frm.mnuManual.PerformClick()
+                    End Sub)
+                Assert.Equal({"レシートファイルがありません"}, lstMessages)
+
+                For i As Integer = 1 To 50
+                    If IO.File.Exists(strOpened) AndAlso IO.File.ReadAllLines(strOpened).Length = 3 Then Exit For
+                    Threading.Thread.Sleep(100)
+                Next
+                Dim strLines = IO.File.ReadAllLines(strOpened)
+                Assert.Equal(3, strLines.Length)
+                Assert.Contains(strLines, Function(l) l.EndsWith("/receipt") AndAlso IO.Directory.Exists(l))
+                Assert.Contains(strLines, Function(l) l.EndsWith("/receipt/T000001.jpg") AndAlso IO.File.Exists(l))
+                Assert.Contains(strLines, Function(l) l.EndsWith("/マニュアル.pdf") AndAlso IO.File.Exists(l))
+            Finally
+                IO.File.Delete(strReceipt)
+                IO.File.Delete(strManual)
+                Environment.SetEnvironmentVariable("PATH", strPath)
+            End Try
         End Using
     End Sub
 

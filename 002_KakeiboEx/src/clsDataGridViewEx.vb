@@ -53,7 +53,7 @@ Public Class clsDataGridViewEx
     Public Shadows ReadOnly Property IsCurrentCellDirty() As Boolean
         Get
             Return MyBase.IsCurrentCellDirty OrElse (blnMono AndAlso IsCurrentCellInEditMode AndAlso TypeOf EditingControl Is IDataGridViewEditingControl AndAlso
-                CStr(CType(EditingControl, IDataGridViewEditingControl).EditingControlFormattedValue) <> CStr(CurrentCell.FormattedValue))
+                CStr(CType(EditingControl, IDataGridViewEditingControl).GetEditingControlFormattedValue(DataGridViewDataErrorContexts.Formatting)) <> CStr(CurrentCell.FormattedValue))
         End Get
     End Property
 
@@ -73,11 +73,12 @@ Public Class clsDataGridViewEx
 
     Protected Overrides Sub OnCellValidating(ByVal e As DataGridViewCellValidatingEventArgs)
         ' Mono commits after this event and reports every commit as a change, so the row counts as
-        ' changed only when the edited text differs here.
-        If blnMono AndAlso IsCurrentCellDirty Then
+        ' changed only when the edited text differs here and the handlers accept it.
+        Dim blnCellDirty As Boolean = blnMono AndAlso IsCurrentCellDirty
+        MyBase.OnCellValidating(e)
+        If blnCellDirty AndAlso Not e.Cancel Then
             blnRowDirty = True
         End If
-        MyBase.OnCellValidating(e)
     End Sub
 
     Protected Overrides Sub OnCellValueChanged(ByVal e As DataGridViewCellEventArgs)
@@ -183,10 +184,14 @@ Public Class clsDataGridViewEx
     Protected Overrides Function ProcessDataGridViewKey(ByVal e As System.Windows.Forms.KeyEventArgs) As Boolean
         If blnMono AndAlso Not blnUserMove Then
             blnUserMove = True
+            Dim blnEditing As Boolean = IsCurrentCellInEditMode
             Try
                 Return ProcessDataGridViewKey(e)
             Finally
                 blnUserMove = False
+                ' Esc drops Mono's editing control with the focus in it; as on .NET the grid takes
+                ' the focus back, so leaving the grid still validates the row.
+                If blnEditing AndAlso Not IsCurrentCellInEditMode Then Focus()
             End Try
         End If
         ' Same rule for Enter arriving as a grid key event rather than as a dialog key.

@@ -1485,6 +1485,8 @@ Public Class frmMain
             For Each dgr As DataGridViewRow In dgvTorihiki.Rows
                 dgr.HeaderCell.ContextMenuStrip = cmnuDgvRow
             Next dgr
+            ' Rows that Mono re-creates when the list changes are copies of the template.
+            dgvTorihiki.RowTemplate.HeaderCell.ContextMenuStrip = cmnuDgvRow
 
             If dgvTorihiki.Rows.Count = 0 Then
                 lblInfo.Text = "取引を入力してください。"

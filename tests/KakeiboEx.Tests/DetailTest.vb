@@ -165,6 +165,30 @@ Public Class DetailTest
     End Sub
 
     <Fact>
+    Public Sub CategoryFilterFollowsPickedCategory()
+        Using frm = OpenSampleBook()
+            Using frmDtl = OpenDetail(frm, "T000004")
+                Dim dgv = frmDtl.dgvTorihikiMeisai
+                ' 一覧のコンボで交通費の行を雑費にしてから、雑費で絞り込む
+                EditCell(dgv, 1, "費目", 6)
+                dgv.CurrentCell = dgv(1, 0)
+                frmDtl.cmbWhereHimoku.SelectedIndex = 6
+                frmDtl.cmdSearch.PerformClick()
+                Assert.Equal(1, dgv.Rows.Count)
+
+                ' 費目一括更新で全行を日用品にしてから、日用品で絞り込む
+                frmDtl.cmbWhereHimoku.SelectedIndex = 0
+                frmDtl.cmdSearch.PerformClick()
+                frmDtl.cmbUpHimoku.SelectedIndex = 5
+                frmDtl.cmdUpHimoku.PerformClick()
+                frmDtl.cmbWhereHimoku.SelectedIndex = 5
+                frmDtl.cmdSearch.PerformClick()
+                Assert.Equal(2, dgv.Rows.Count)
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub MovingEndLinesWithZeroOrderDoesNothing()
         Using frm = OpenSampleBook()
             Meisai("T000004", 1)("SEQ") = 0

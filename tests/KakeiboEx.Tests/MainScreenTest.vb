@@ -96,6 +96,24 @@ Public Class MainScreenTest
     End Sub
 
     <Fact>
+    Public Sub ListedRowsKeepRowMenu()
+        Using frm = OpenSampleBook()
+            Dim AssertMenus = Sub() Assert.All(Grid(frm).Rows.Cast(Of DataGridViewRow), Sub(r) Assert.Same(frm.cmnuDgvRow, r.HeaderCell.ContextMenuStrip))
+            frm.cmdNew.PerformClick()
+            Dim intRow = Grid(frm).Rows.Count - 1
+            EditCell(Grid(frm), intRow, "費目", 1)
+            EditCell(Grid(frm), intRow, "出金", "100")
+            Grid(frm).CurrentCell = Grid(frm)(0, 0)
+            AssertMenus()
+
+            WithDialogs(Sub(dlg) CType(dlg, KakeiboEx.frmTorihikiDetail).cmdOk.PerformClick(),
+                        Sub() CallMethod(frm, "dgvTorihiki_CellContentClick", Grid(frm), New DataGridViewCellEventArgs(Grid(frm).Columns("明細").Index, RowOf(frm, "T000004"))))
+            Assert.Equal("明細画面からの取引変更を反映しました。", frm.lblInfo.Text)
+            AssertMenus()
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub InvalidAmountShowsMessageAndKeepsCell()
         Using frm = OpenSampleBook()
             frm.cmdNew.PerformClick()
@@ -111,6 +129,30 @@ Public Class MainScreenTest
             lstMessages = AnswerMessageBox(DialogResult.OK, Sub() Grid(frm).CurrentCell = Grid(frm)("摘要", intRow))
             Assert.Equal({New clsCalc("(1+2").ErrorMessage}, lstMessages)
             Assert.True(Grid(frm).IsCurrentCellInEditMode)
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub EscapeAfterRefusedAmountThenNewEntry()
+        Using frm = OpenSampleBook()
+            ' 断られた金額をEscで戻して行を離れると、変更はない
+            EditCell(Grid(frm), RowOf(frm, "T000001"), "出金", "abc")
+            AnswerMessageBox(DialogResult.OK, Sub() Grid(frm).CurrentCell = Grid(frm)("摘要", RowOf(frm, "T000001")))
+            CallMethod(Grid(frm), "ProcessDataGridViewKey", New KeyEventArgs(Keys.Escape))
+            Grid(frm).CurrentCell = Grid(frm)("摘要", RowOf(frm, "T000002"))
+            Assert.Equal("編集をキャンセルしました。", frm.lblInfo.Text)
+            Assert.False(Search(frm).CheckMod())
+
+            ' 別のセルの編集をEscでやめても、ボタンを押す前に行の変更が保存される
+            EditCell(Grid(frm), RowOf(frm, "T000002"), "摘要", "給料日")
+            EditCell(Grid(frm), RowOf(frm, "T000002"), "入金", "1")
+            CallMethod(Grid(frm), "ProcessDataGridViewKey", New KeyEventArgs(Keys.Escape))
+            frm.cmdNew.Focus()
+            frm.cmdNew.PerformClick()
+
+            Assert.Equal("給料日", g_objDataMng.TorihikiTable.Rows.Find("T000002")("TEKIYOU"))
+            Assert.Equal(Grid(frm).Rows.Count - 1, Grid(frm).CurrentCell.RowIndex)
+            Assert.True(IsDBNull(Search(frm).DispSimTorihikiView(Grid(frm).CurrentCell.RowIndex)("取引番号")))
         End Using
     End Sub
 

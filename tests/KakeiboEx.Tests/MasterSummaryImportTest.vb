@@ -70,6 +70,26 @@ Public Class MasterSummaryImportTest
     End Sub
 
     <Fact>
+    Public Sub DropdownOrDateOnlyChangeIsStored()
+        Using frmMain = OpenSampleBook()
+            Using frm = OpenMasterMente()
+                Dim dgvKouza = frm.dgvKouzaMaster
+                EditCell(dgvKouza, 1, "開始日", New Date(Now.Year, 1, 2))
+                dgvKouza.CurrentCell = dgvKouza(1, 0)
+                frm.tab.SelectedIndex = 1
+                Dim dgv = frm.dgvHimokuMaster
+                EditCell(dgv, 3, "タイプ", 1)
+                dgv.CurrentCell = dgv(1, 0)
+                EditCell(dgv, 4, "使用限定口座", 2)
+                dgv.CurrentCell = dgv(1, 0)
+            End Using
+            Assert.Equal(New Date(Now.Year, 1, 2), CDate(g_objDataMng.KouzaMasterTable.Rows.Find("K002")("START_DATE")))
+            Assert.Equal("2", g_objDataMng.HimokuMasterTable.Rows.Find("H004")("TYPE"))
+            Assert.Equal("K002", g_objDataMng.HimokuMasterTable.Rows.Find("H005")("USE_ONLY_KOUZA_CODE"))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub UnchangedAccountEditDoesNotBlockClose()
         Using frmMain = OpenSampleBook()
             Dim frm = OpenMasterMente()

@@ -52,6 +52,7 @@ Public Class DetailTest
             Dim objView = Search(frm).DispSimTorihikiView
             Assert.Equal("3", objView(RowOf(frm, "T000004"))("明細数"))
             Assert.Equal("1", objView(RowOf(frm, "T000002"))("明細数"))
+            Assert.All(frm.dgvTorihiki.Rows.Cast(Of DataGridViewRow), Sub(r) Assert.Same(frm.cmnuDgvRow, r.HeaderCell.ContextMenuStrip))
         End Using
     End Sub
 

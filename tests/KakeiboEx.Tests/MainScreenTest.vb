@@ -96,20 +96,16 @@ Public Class MainScreenTest
     End Sub
 
     <Fact>
-    Public Sub ListedRowsKeepRowMenu()
+    Public Sub EntryPlacedMidListKeepsRowMenus()
         Using frm = OpenSampleBook()
-            Dim AssertMenus = Sub() Assert.All(Grid(frm).Rows.Cast(Of DataGridViewRow), Sub(r) Assert.Same(frm.cmnuDgvRow, r.HeaderCell.ContextMenuStrip))
             frm.cmdNew.PerformClick()
             Dim intRow = Grid(frm).Rows.Count - 1
+            ' 一覧の途中に並ぶ日付で入力する
+            EditCell(Grid(frm), intRow, "支払日", New Date(Now.Year, 1, 6))
             EditCell(Grid(frm), intRow, "費目", 1)
             EditCell(Grid(frm), intRow, "出金", "100")
             Grid(frm).CurrentCell = Grid(frm)(0, 0)
-            AssertMenus()
-
-            WithDialogs(Sub(dlg) CType(dlg, KakeiboEx.frmTorihikiDetail).cmdOk.PerformClick(),
-                        Sub() CallMethod(frm, "dgvTorihiki_CellContentClick", Grid(frm), New DataGridViewCellEventArgs(Grid(frm).Columns("明細").Index, RowOf(frm, "T000004"))))
-            Assert.Equal("明細画面からの取引変更を反映しました。", frm.lblInfo.Text)
-            AssertMenus()
+            Assert.All(Grid(frm).Rows.Cast(Of DataGridViewRow), Sub(r) Assert.Same(frm.cmnuDgvRow, r.HeaderCell.ContextMenuStrip))
         End Using
     End Sub
 

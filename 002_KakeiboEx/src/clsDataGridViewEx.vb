@@ -81,6 +81,14 @@ Public Class clsDataGridViewEx
         End If
     End Sub
 
+    Public Overrides Function BeginEdit(ByVal selectAll As Boolean) As Boolean
+        ' As on .NET the editing control takes the focus, also when the edit is begun by a button
+        ' (新規), so the user's keys, Esc among them, reach the cell.
+        Dim blnResult As Boolean = MyBase.BeginEdit(selectAll)
+        If blnMono AndAlso blnResult AndAlso EditingControl IsNot Nothing Then EditingControl.Focus()
+        Return blnResult
+    End Function
+
     Protected Overrides Sub OnCellValueChanged(ByVal e As DataGridViewCellEventArgs)
         MyBase.OnCellValueChanged(e)
         If blnMono AndAlso IsCurrentCellInEditMode AndAlso e.RowIndex = CurrentCell.RowIndex Then
@@ -161,14 +169,8 @@ Public Class clsDataGridViewEx
         If blnMono AndAlso keyData = Keys.Escape AndAlso Not IsCurrentCellInEditMode Then
             blnRowDirty = False
         End If
-        ' Keys move the current cell as the user does: the call is made again with the flag set.
         If blnMono AndAlso Not blnUserMove Then
-            blnUserMove = True
-            Try
-                Return ProcessDialogKey(keyData)
-            Finally
-                blnUserMove = False
-            End Try
+            Return ProcessUserKey(Function() ProcessDialogKey(keyData))
         End If
         ' In the last column Enter keeps its default handling; modifiers are masked off, so Enter
         ' with Shift or Ctrl counts too.
@@ -183,16 +185,7 @@ Public Class clsDataGridViewEx
                                                               Flags:=System.Security.Permissions.SecurityPermissionFlag.UnmanagedCode)> _
     Protected Overrides Function ProcessDataGridViewKey(ByVal e As System.Windows.Forms.KeyEventArgs) As Boolean
         If blnMono AndAlso Not blnUserMove Then
-            blnUserMove = True
-            Dim blnEditing As Boolean = IsCurrentCellInEditMode
-            Try
-                Return ProcessDataGridViewKey(e)
-            Finally
-                blnUserMove = False
-                ' Esc drops Mono's editing control with the focus in it; as on .NET the grid takes
-                ' the focus back, so leaving the grid still validates the row.
-                If blnEditing AndAlso Not IsCurrentCellInEditMode Then Focus()
-            End Try
+            Return ProcessUserKey(Function() ProcessDataGridViewKey(e))
         End If
         ' Same rule for Enter arriving as a grid key event rather than as a dialog key.
         If Me.CurrentCell IsNot Nothing AndAlso _
@@ -201,6 +194,24 @@ Public Class clsDataGridViewEx
         Else
             Return MyBase.ProcessDataGridViewKey(e)
         End If
+    End Function
+
+    ''' <summary>
+    ''' Mono only: keys move the current cell as the user does, so the key is processed again with
+    ''' the flag set. A key that ends the cell edit, such as Esc, drops Mono's editing control with
+    ''' the focus in it, whether it reached the grid as a dialog key (pressed in the editing control)
+    ''' or as a grid key; as on .NET the grid takes the focus back, so leaving the grid for a button
+    ''' still validates the row before the button's click.
+    ''' </summary>
+    Private Function ProcessUserKey(ByVal p_process As Func(Of Boolean)) As Boolean
+        blnUserMove = True
+        Dim blnEditing As Boolean = IsCurrentCellInEditMode
+        Try
+            Return p_process()
+        Finally
+            blnUserMove = False
+            If blnEditing AndAlso Not IsCurrentCellInEditMode Then Focus()
+        End Try
     End Function
 
     ''' <summary>

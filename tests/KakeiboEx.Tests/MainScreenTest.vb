@@ -129,26 +129,36 @@ Public Class MainScreenTest
     End Sub
 
     <Fact>
-    Public Sub EscapeAfterRefusedAmountThenNewEntry()
+    Public Sub EscapeThenNewEntry()
         Using frm = OpenSampleBook()
             ' 断られた金額をEscで戻して行を離れると、変更はない
             EditCell(Grid(frm), RowOf(frm, "T000001"), "出金", "abc")
             AnswerMessageBox(DialogResult.OK, Sub() Grid(frm).CurrentCell = Grid(frm)("摘要", RowOf(frm, "T000001")))
-            CallMethod(Grid(frm), "ProcessDataGridViewKey", New KeyEventArgs(Keys.Escape))
+            PressKey(Keys.Escape)
             Grid(frm).CurrentCell = Grid(frm)("摘要", RowOf(frm, "T000002"))
             Assert.Equal("編集をキャンセルしました。", frm.lblInfo.Text)
             Assert.False(Search(frm).CheckMod())
 
-            ' 別のセルの編集をEscでやめても、ボタンを押す前に行の変更が保存される
-            EditCell(Grid(frm), RowOf(frm, "T000002"), "摘要", "給料日")
-            EditCell(Grid(frm), RowOf(frm, "T000002"), "入金", "1")
-            CallMethod(Grid(frm), "ProcessDataGridViewKey", New KeyEventArgs(Keys.Escape))
+            ' 新規をEscでやめてもう一度新規を押すと、新規行は一つ
+            frm.cmdNew.Focus()
+            frm.cmdNew.PerformClick()
+            PressKey(Keys.Escape)
+            frm.cmdNew.Focus()
+            frm.cmdNew.PerformClick()
+            Assert.Equal(4, Grid(frm).Rows.Count)
+
+            ' 金額の入力をEscでやめて新規を押すと、その前に行が検証され日付順に保存される
+            EditCell(Grid(frm), 3, "支払日", New Date(Now.Year, 1, 6))
+            EditCell(Grid(frm), 3, "費目", 1)
+            EditCell(Grid(frm), 3, "出金", "100")
+            PressKey(Keys.Escape)
             frm.cmdNew.Focus()
             frm.cmdNew.PerformClick()
 
-            Assert.Equal("給料日", g_objDataMng.TorihikiTable.Rows.Find("T000002")("TEKIYOU"))
-            Assert.Equal(Grid(frm).Rows.Count - 1, Grid(frm).CurrentCell.RowIndex)
-            Assert.True(IsDBNull(Search(frm).DispSimTorihikiView(Grid(frm).CurrentCell.RowIndex)("取引番号")))
+            Assert.Equal(New Date(Now.Year, 1, 6), g_objDataMng.TorihikiTable.Rows.Find("T000005")("SHIHARAI_DATE"))
+            Assert.Equal(RowOf(frm, "T000002") + 1, RowOf(frm, "T000005"))
+            Assert.Equal({4, 5}, {Grid(frm).CurrentCell.RowIndex, Grid(frm).Rows.Count})
+            Assert.True(IsDBNull(Search(frm).DispSimTorihikiView(4)("取引番号")))
         End Using
     End Sub
 

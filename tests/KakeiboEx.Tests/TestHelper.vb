@@ -53,11 +53,11 @@ Module TestHelper
     End Function
 
     ''' <summary>
-    ''' 主画面の一覧で取引番号の行の位置（無ければ-1）
+    ''' 主画面の一覧で取引番号の行の位置（無ければ-1、保存前の行は空の番号）
     ''' </summary>
     Public Function RowOf(ByVal p_frm As KakeiboEx.frmMain, ByVal p_strNo As String) As Integer
         For Each dgr As DataGridViewRow In p_frm.dgvTorihiki.Rows
-            If CStr(dgr.Cells("取引番号").Value) = p_strNo Then Return dgr.Index
+            If Convert.ToString(dgr.Cells("取引番号").Value) = p_strNo Then Return dgr.Index
         Next
         Return -1
     End Function
@@ -110,6 +110,20 @@ Module TestHelper
     Public Function MessageText(ByVal p_frm As Form) As String
         Return CStr(p_frm.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(p_frm))
     End Function
+
+    ''' <summary>
+    ''' 利用者のキー入力と同じく、フォーカスのあるコントロールにキー押下を渡す：Monoのメッセージループ
+    ''' と同じく先に前処理させ（ダイアログキーなど）、残りはそのウィンドウに送る
+    ''' </summary>
+    Public Sub PressKey(ByVal p_key As Keys)
+        Dim objFocus As Object = GetType(Control).Assembly.GetType("System.Windows.Forms.XplatUI").GetMethod("GetFocus", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
+        Dim ctl As Control = Control.FromHandle(CType(objFocus, IntPtr))
+        Dim msg As Message = Message.Create(ctl.Handle, &H100, New IntPtr(p_key), IntPtr.Zero)
+        If ctl.PreProcessControlMessage(msg) <> PreProcessControlState.MessageProcessed Then
+            CallMethod(ctl, "WndProc", msg)
+        End If
+        Application.DoEvents()
+    End Sub
 
     ''' <summary>
     ''' 利用者と同じくセルを編集する（コンボは位置、日付は日付、他は文字）。確定は次のセルへ移った時

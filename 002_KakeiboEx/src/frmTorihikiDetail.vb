@@ -484,8 +484,8 @@ Public Class frmTorihikiDetail
         dgvTorihikiMeisai.ClearSelection()
         objTorihikiMeisai.AddMeisai()
         g_objLog.Write("cmdNew_Click", "I", "行追加完了")
-        '新規行にカーソル移動
-        dgvTorihikiMeisai.CurrentCell = dgvTorihikiMeisai.Item(0, dgvTorihikiMeisai.Rows.Count - 1)
+        '新規行の費目にカーソル移動（取引番号は読み取り専用のため、編集を開始できない）
+        dgvTorihikiMeisai.CurrentCell = dgvTorihikiMeisai.Item("費目", dgvTorihikiMeisai.Rows.Count - 1)
         dgvTorihikiMeisai.BeginEdit(False)
 
         g_objLog.Write("cmdNew_Click", "I", "新規行を選択完了")

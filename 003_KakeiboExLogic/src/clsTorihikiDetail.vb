@@ -756,12 +756,18 @@ Public Class clsTorihikiDetail
     End Sub
 
     Public Sub DeleteTorihikiMeisai(ByVal p_intMeisaiNo)
+        Dim intEditing As Integer = intEditingRowIndex
         intEditingRowIndex = -1
         Dim myDataRow As DataRow
         ' A line added but not yet checked has no 明細番号, so when no line carries the number, the
-        ' first unnumbered line is taken.
+        ' line being edited is taken if it has none (the first line of an unsaved entry has none
+        ' either), else the first unnumbered line.
         If dtTorihikiMeisai.Select("明細番号=" & p_intMeisaiNo).Count = 0 Then
-            myDataRow = dtTorihikiMeisai.Select("明細番号 is null")(0)
+            If intEditing <> -1 AndAlso IsDBNull(dvTorihikiMeisaiView.Item(intEditing).Item("明細番号")) Then
+                myDataRow = dvTorihikiMeisaiView.Item(intEditing).Row
+            Else
+                myDataRow = dtTorihikiMeisai.Select("明細番号 is null")(0)
+            End If
         Else
             myDataRow = dtTorihikiMeisai.Select("明細番号=" & p_intMeisaiNo)(0)
         End If

@@ -57,6 +57,25 @@ Public Class DetailTest
     End Sub
 
     <Fact>
+    Public Sub EscapeThenNewLineLeavesOneBlankLine()
+        Using frm = OpenSampleBook()
+            ' 保存前の取引（明細の一行目も明細番号がない）の明細画面で、新規をEscでやめてもう一度新規を押す
+            frm.cmdNew.PerformClick()
+            EditCell(frm.dgvTorihiki, 3, "費目", 1)
+            EditCell(frm.dgvTorihiki, 3, "出金", "100")
+            frm.dgvTorihiki.CurrentCell = frm.dgvTorihiki("明細", 3)
+            Using frmDtl = OpenDetail(frm, "")
+                frmDtl.cmdNew.Focus()
+                frmDtl.cmdNew.PerformClick()
+                PressKey(Keys.Escape)
+                frmDtl.cmdNew.Focus()
+                frmDtl.cmdNew.PerformClick()
+                Assert.Equal({"100", ""}, frmDtl.TorihikiDetail.TorihikiMeisaiView.Cast(Of DataRowView).Select(Function(r) Convert.ToString(r("出金"))))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CopyIsStoredAsNewTransaction()
         Using frm = OpenSampleBook()
             frm.dgvTorihiki.ClearSelection()

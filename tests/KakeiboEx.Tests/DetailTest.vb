@@ -65,11 +65,9 @@ Public Class DetailTest
             EditCell(frm.dgvTorihiki, 3, "出金", "100")
             frm.dgvTorihiki.CurrentCell = frm.dgvTorihiki("明細", 3)
             Using frmDtl = OpenDetail(frm, "")
-                frmDtl.cmdNew.Focus()
-                frmDtl.cmdNew.PerformClick()
+                ClickButton(frmDtl.cmdNew)
                 PressKey(Keys.Escape)
-                frmDtl.cmdNew.Focus()
-                frmDtl.cmdNew.PerformClick()
+                ClickButton(frmDtl.cmdNew)
                 Assert.Equal({"100", ""}, frmDtl.TorihikiDetail.TorihikiMeisaiView.Cast(Of DataRowView).Select(Function(r) Convert.ToString(r("出金"))))
             End Using
         End Using

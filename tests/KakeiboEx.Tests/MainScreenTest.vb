@@ -140,11 +140,9 @@ Public Class MainScreenTest
             Assert.False(Search(frm).CheckMod())
 
             ' 新規をEscでやめてもう一度新規を押すと、新規行は一つ
-            frm.cmdNew.Focus()
-            frm.cmdNew.PerformClick()
+            ClickButton(frm.cmdNew)
             PressKey(Keys.Escape)
-            frm.cmdNew.Focus()
-            frm.cmdNew.PerformClick()
+            ClickButton(frm.cmdNew)
             Assert.Equal(4, Grid(frm).Rows.Count)
 
             ' 金額の入力をEscでやめて新規を押すと、その前に行が検証され日付順に保存される
@@ -152,8 +150,7 @@ Public Class MainScreenTest
             EditCell(Grid(frm), 3, "費目", 1)
             EditCell(Grid(frm), 3, "出金", "100")
             PressKey(Keys.Escape)
-            frm.cmdNew.Focus()
-            frm.cmdNew.PerformClick()
+            ClickButton(frm.cmdNew)
 
             Assert.Equal(New Date(Now.Year, 1, 6), g_objDataMng.TorihikiTable.Rows.Find("T000005")("SHIHARAI_DATE"))
             Assert.Equal(RowOf(frm, "T000002") + 1, RowOf(frm, "T000005"))

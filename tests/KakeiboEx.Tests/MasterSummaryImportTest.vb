@@ -18,11 +18,9 @@ Public Class MasterSummaryImportTest
             Using frm = OpenMasterMente()
                 Dim dgv = frm.dgvKouzaMaster
                 ' 新規をEscでやめてもう一度新規を押しても、新規行は一つ
-                frm.cmdNew.Focus()
-                frm.cmdNew.PerformClick()
+                ClickButton(frm.cmdNew)
                 PressKey(Keys.Escape)
-                frm.cmdNew.Focus()
-                frm.cmdNew.PerformClick()
+                ClickButton(frm.cmdNew)
                 Assert.Equal(3, dgv.Rows.Count)
                 EditCell(dgv, 2, "口座名称", "財布")
                 EditCell(dgv, 2, "開始日", New Date(Now.Year, 1, 1))

@@ -112,6 +112,14 @@ Module TestHelper
     End Function
 
     ''' <summary>
+    ''' 利用者のクリックと同じく、フォーカスをボタンに移してから押す（一覧を離れる時の行の検証が先に走る）
+    ''' </summary>
+    Public Sub ClickButton(ByVal p_cmd As Button)
+        p_cmd.Focus()
+        p_cmd.PerformClick()
+    End Sub
+
+    ''' <summary>
     ''' 利用者のキー入力と同じく、フォーカスのあるコントロールにキー押下を渡す：Monoのメッセージループ
     ''' と同じく先に前処理させ（ダイアログキーなど）、残りはそのウィンドウに送る
     ''' </summary>

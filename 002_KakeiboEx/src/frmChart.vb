@@ -184,9 +184,10 @@ Public Class frmChart
         End If
         myobjChart.RangeDateFrom = txtWhereShiharaiDateFrom.Text
 
-        If txtWhereShiharaiDateTo.Text = "" Then
+        If txtWhereShiharaiDateTo.Text = "" And IsDate(txtWhereShiharaiDateFrom.Text) Then
             ' One month after the start, minus one day: a start on the 1st ends on the month's
-            ' last day, a start on the 15th ends on the 14th of the next month.
+            ' last day, a start on the 15th ends on the 14th of the next month. A start that is no
+            ' date leaves the end empty, and the input check below reports it.
             txtWhereShiharaiDateTo.Text = Format(DateAdd(DateInterval.Day, -1, DateAdd(DateInterval.Month, 1, CDate(txtWhereShiharaiDateFrom.Text))), "yyy/MM/dd")
         End If
         myobjChart.RangeDateTo = txtWhereShiharaiDateTo.Text

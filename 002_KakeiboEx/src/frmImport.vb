@@ -17,7 +17,7 @@ Public Class frmImport
         For ii As Int16 = 0 To myobjMasterScreenItem.KouzaMaster.Count - 1
             Me.cmbKouza.Items.Add(myobjMasterScreenItem.KouzaMaster(ii).Item("KOUZA_NAME"))
         Next
-        ' An empty account master makes this throw, since index 0 does not exist.
+        ' frmMain opens this screen only when an account exists, so index 0 exists.
         Me.cmbKouza.SelectedIndex = 0
         Me.cmbKouza.DropDownStyle = ComboBoxStyle.DropDownList
 

@@ -184,11 +184,11 @@ Public Class frmMain
         dgvTorihiki.Columns.Add(Col11)
 
         Dim wRowWidth As Int16
-        ' Indices are zero-based in the order the columns were added: 5, 6 and 7 are 摘要, 入金 and
-        ' 出金.
-        dgvTorihiki.Columns.Item(5).DefaultCellStyle.Format = "c"
+        ' Indices are zero-based in the order the columns were added: 6, 7 and 8 are 入金, 出金 and
+        ' 残高.
         dgvTorihiki.Columns.Item(6).DefaultCellStyle.Format = "c"
         dgvTorihiki.Columns.Item(7).DefaultCellStyle.Format = "c"
+        dgvTorihiki.Columns.Item(8).DefaultCellStyle.Format = "c"
         wRowWidth = 0
         For i As Int16 = 0 To dgvTorihiki.Columns.Count - 1
             If dgvTorihiki.Columns.Item(i).Visible Then
@@ -532,14 +532,16 @@ Public Class frmMain
         ' 背景の描画
         e.DrawBackground()
 
-        ' 画像を描画
-        e.Graphics.DrawImage(New Bitmap(myAssembly.GetManifestResourceStream(wFileName)), e.Bounds.X, e.Bounds.Y)
+        ' 画像を描画（画像とフォントは描画ごとに作るので、描画後に解放する）
+        Using objStream As IO.Stream = myAssembly.GetManifestResourceStream(wFileName), bmpType As New Bitmap(objStream), fntItem As New Font(comboBox.Font.FontFamily, 8)
+            e.Graphics.DrawImage(bmpType, e.Bounds.X, e.Bounds.Y)
 
-        ' 文字列の描画
-        e.Graphics.DrawString(comboBox.Items(e.Index).ToString(), _
-                              New Font(comboBox.Items(e.Index).ToString(), 8), _
-                              New SolidBrush(Color.Black), _
-                              e.Bounds.X + New Bitmap(myAssembly.GetManifestResourceStream(wFileName)).Width, e.Bounds.Y)
+            ' 文字列の描画
+            e.Graphics.DrawString(comboBox.Items(e.Index).ToString(), _
+                                  fntItem, _
+                                  Brushes.Black, _
+                                  e.Bounds.X + bmpType.Width, e.Bounds.Y)
+        End Using
 
         ' フォーカスの四角形を描画
         e.DrawFocusRectangle()
@@ -811,6 +813,7 @@ Public Class frmMain
         If dataGridViewComboBox IsNot Nothing Then
             'デリゲートを戻しておかないと、常にイベントが発生しまくってしまう（セレクトチェンジイベントまで起こらないときがある）
             RemoveHandler dataGridViewComboBox.SelectedIndexChanged, AddressOf dataGridViewComboBoxHimoku_SelectedIndexChanged
+            RemoveHandler dataGridViewComboBox.DrawItem, AddressOf dataGridViewComboBoxHimoku_DrawItem
             dataGridViewComboBox = Nothing
         End If
 
@@ -1862,9 +1865,14 @@ Public Class frmMain
     Private Sub mnuChartBalTC_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuChartBalTC.Click
         Dim frmChrt As frmChart
 
+        ' Needs a selected account, so with no accounts the chart is not opened.
+        If cmbKouza.Items.Count = 0 Then
+            MsgBox("口座が登録されていないため、グラフを表示できません。マスタメンテナンスで口座を登録してください。", vbInformation, "グラフ表示")
+            Exit Sub
+        End If
+
         frmChrt = New frmChart
         frmChrt.myobjChart.ChartType = "残高推移"
-        ' Needs a selected account. With no accounts, SelectedIndex is -1 and the lookup fails.
         frmChrt.myobjChart.KouzaCode = objScreenItem.KouzaMaster.Item(cmbKouza.SelectedIndex).Item("KOUZA_CODE")
         frmChrt.ShowDialog()
 
@@ -1879,6 +1887,11 @@ Public Class frmMain
     Private Sub mnuChartHimoku_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuChartHimoku.Click
         Dim frmChrt As frmChart
 
+        If cmbKouza.Items.Count = 0 Then
+            MsgBox("口座が登録されていないため、グラフを表示できません。マスタメンテナンスで口座を登録してください。", vbInformation, "グラフ表示")
+            Exit Sub
+        End If
+
         frmChrt = New frmChart
         frmChrt.myobjChart.ChartType = "費目別出金"
         frmChrt.myobjChart.KouzaCode = objScreenItem.KouzaMaster.Item(cmbKouza.SelectedIndex).Item("KOUZA_CODE")
@@ -1888,6 +1901,12 @@ Public Class frmMain
 
     Private Sub mnuCsvImport_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCsvImport.Click
         Dim frmImpt As frmImport
+
+        ' The import goes into a chosen account, so with no accounts the screen is not opened.
+        If cmbKouza.Items.Count = 0 Then
+            MsgBox("口座が登録されていないため、インポートできません。マスタメンテナンスで口座を登録してください。", vbInformation, "インポート")
+            Exit Sub
+        End If
 
         frmImpt = New frmImport
         frmImpt.ShowDialog()

@@ -601,8 +601,8 @@ Next01:
     Private Sub cmdUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSeqMin.Click, cmdSeqPlus.Click
         g_objLog.write("cmdDel_Click", "I", "■イベント：↑↓ボタンクリックが開始")
 
-        '口座マスタの場合
-        If myobjMasterMente.EditingMaster = "KOUZA" Then
+        '口座マスタの場合（行が無く現在のセルが無い時は何もしない）
+        If myobjMasterMente.EditingMaster = "KOUZA" And Me.dgvKouzaMaster.CurrentCell IsNot Nothing Then
             ' cmdSeqPlus shows "↓" and passes "UP", which raises the sort number and moves the row
             ' lower in the list. cmdSeqMin does the reverse.
             If sender.name = "cmdSeqPlus" Then       'プラスボタン押下
@@ -615,7 +615,7 @@ Next01:
             '「使用限定口座」を口座マスタ登録状況に併せて構成する
             SetUseOnlyKouzaComboboxItem()
             '費目マスタの場合
-        ElseIf myobjMasterMente.EditingMaster = "HIMOKU" Then
+        ElseIf myobjMasterMente.EditingMaster = "HIMOKU" And Me.dgvHimokuMaster.CurrentCell IsNot Nothing Then
             If sender.name = "cmdSeqPlus" Then       'プラスボタン押下
                 g_objLog.write("cmdDel_Click", "I", "順番を増やす")
                 myobjMasterMente.MoveHimokuSeq(Me.dgvHimokuMaster.CurrentCell.RowIndex, "UP")

@@ -370,6 +370,9 @@ Public Class frmTorihikiDetail
         cmbWhereHimoku.DrawMode = DrawMode.OwnerDrawVariable
         cmbWhereHimoku.ItemHeight = 14
         cmbWhereHimoku.DropDownHeight = 300
+        ' The handler (also attached by Handles) is taken off first, so each account change keeps
+        ' it once.
+        RemoveHandler cmbWhereHimoku.DrawItem, AddressOf cmbWhereHimoku_DrawItem
         AddHandler cmbWhereHimoku.DrawItem, AddressOf cmbWhereHimoku_DrawItem
     End Sub
 
@@ -402,8 +405,11 @@ Public Class frmTorihikiDetail
                     Exit Sub
             End Select
             e.DrawBackground()
-            e.Graphics.DrawImage(New Bitmap(myAssembly.GetManifestResourceStream(ResouceFileName)), e.Bounds.X, e.Bounds.Y)
-            e.Graphics.DrawString(cmbWhereHimoku.Items(e.Index).ToString, New Font(cmbWhereHimoku.Items(e.Index).ToString, 8), New SolidBrush(Color.Black), e.Bounds.X + New Bitmap(myAssembly.GetManifestResourceStream(ResouceFileName)).Width, e.Bounds.Y)
+            ' The image and font are made for each draw, so they are released after it.
+            Using objStream As IO.Stream = myAssembly.GetManifestResourceStream(ResouceFileName), bmpType As New Bitmap(objStream), fntItem As New Font(cmbWhereHimoku.Font.FontFamily, 8)
+                e.Graphics.DrawImage(bmpType, e.Bounds.X, e.Bounds.Y)
+                e.Graphics.DrawString(cmbWhereHimoku.Items(e.Index).ToString, fntItem, Brushes.Black, e.Bounds.X + bmpType.Width, e.Bounds.Y)
+            End Using
             e.DrawFocusRectangle()
         End If
     End Sub
@@ -550,8 +556,10 @@ Public Class frmTorihikiDetail
                     Exit Sub
             End Select
             e.DrawBackground()
-            e.Graphics.DrawImage(New Bitmap(myAssembly.GetManifestResourceStream(ResouceFileName)), e.Bounds.X, e.Bounds.Y)
-            e.Graphics.DrawString(dgvcomboBoxHimoku.Items(e.Index).ToString, New Font(dgvcomboBoxHimoku.Items(e.Index).ToString, 8), New SolidBrush(Color.Black), e.Bounds.X + New Bitmap(myAssembly.GetManifestResourceStream(ResouceFileName)).Width, e.Bounds.Y)
+            Using objStream As IO.Stream = myAssembly.GetManifestResourceStream(ResouceFileName), bmpType As New Bitmap(objStream), fntItem As New Font(dgvcomboBoxHimoku.Font.FontFamily, 8)
+                e.Graphics.DrawImage(bmpType, e.Bounds.X, e.Bounds.Y)
+                e.Graphics.DrawString(dgvcomboBoxHimoku.Items(e.Index).ToString, fntItem, Brushes.Black, e.Bounds.X + bmpType.Width, e.Bounds.Y)
+            End Using
             e.DrawFocusRectangle()
         End If
     End Sub
@@ -725,10 +733,11 @@ Public Class frmTorihikiDetail
         g_objLog.Write("dgvTorihikiMeisai_CellEndEdit", "I", "■イベント：選択したセルに対して編集モードが完了が開始")
         '費目コンボボックス削除
         If Not dataGridViewComboBox Is Nothing Then
-            ' The handler is removed so repeated edits, which may reuse the same editing control,
-            ' do not stack it. Clearing the field makes the 費目 branch in CellValidated skip until
+            ' The handlers are removed so repeated edits, which may reuse the same editing control,
+            ' do not stack them. Clearing the field makes the 費目 branch in CellValidated skip until
             ' the next combo edit.
             RemoveHandler dataGridViewComboBox.SelectedIndexChanged, AddressOf dataGridViewComboBoxHimoku_SelectedIndexChanged
+            RemoveHandler dataGridViewComboBox.DrawItem, AddressOf dataGridViewComboBoxHimoku_DrawItem
             dataGridViewComboBox = Nothing
             g_objLog.Write("dgvTorihikiMeisai_CellEndEdit", "I", "費目コンボボックス削除")
         End If
@@ -1106,11 +1115,12 @@ Public Class frmTorihikiDetail
                     Exit Sub
                 End If
 
-                ' A save error is only shown; e.Cancel is not set, so the form still closes.
+                ' A save error is shown and the form stays open, as for a failed check.
                 Try
                     objTorihikiMeisai.UpTorihikiData()
                 Catch ex As Exception
                     MsgBox(ex.Message, MsgBoxStyle.Information, "取引入力エラー")
+                    e.Cancel = True
                 End Try
             End If
         End If

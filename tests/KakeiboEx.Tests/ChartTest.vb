@@ -106,6 +106,9 @@ Public Class ChartTest
         Using frmMain = OpenSampleBook()
             Dim lstMessages = AnswerMessageBox(DialogResult.OK, Sub() OpenChart(frmMain, "残高推移", Now.Year & "/02/01", Now.Year & "/01/01").Dispose())
             Assert.Equal({"日付範囲の大小が不正です。"}, lstMessages)
+            ' 日付でない開始日で終了日が空なら、終了日は決めずに入力チェックが知らせる
+            lstMessages = AnswerMessageBox(DialogResult.OK, Sub() OpenChart(frmMain, "費目別出金", "abc", "").Dispose())
+            Assert.Equal({"範囲の日付が日付形式で入力されていません。"}, lstMessages)
         End Using
     End Sub
 

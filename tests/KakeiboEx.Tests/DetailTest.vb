@@ -150,6 +150,8 @@ Public Class DetailTest
             Assert.Equal(5000D, CDec(objFrom("KINGAKU")))
             Assert.Equal("T000006", objFrom("TRANS_TORIHIKI_NO"))
             Assert.Equal("T000005", objTo("TRANS_TORIHIKI_NO"))
+            Assert.Equal(objTo("MEISAI_NO"), objFrom("TRANS_MEISAI_NO"))
+            Assert.Equal(objFrom("MEISAI_NO"), objTo("TRANS_MEISAI_NO"))
             Assert.Equal("K002", objFrom("TRANS_KOUZA_CODE"))
             Assert.Equal("5,000", Cell(frm, "T000005", "出金"))
             Assert.Equal(New Date(Now.Year, 1, 3), g_objDataMng.TorihikiTable.Rows.Find("T000005")("SHIHARAI_DATE"))
@@ -339,6 +341,21 @@ Public Class DetailTest
                 dgv.CurrentCell = dgv("出金", 0)
                 CallMethod(dgv, "OnCellValidated", New DataGridViewCellEventArgs(dgv.Columns("出金").Index, 0))
                 Assert.Equal("=200+300", frmDtl.TorihikiDetail.TorihikiMeisaiView(0)("金額入力値"))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub FailedSaveKeepsDetailOpen()
+        Using frm = OpenSampleBook()
+            Using frmDtl = OpenDetail(frm, "T000004")
+                ' 共有の明細行が無くなっていて保存できなければ、知らせて画面を開いたままにする
+                g_objDataMng.TorihikiMeisaiTable.Rows.Remove(Meisai("T000004", 1))
+                Dim lstMessages = AnswerMessageBox(DialogResult.OK, Sub() frmDtl.cmdOk.PerformClick())
+                Assert.Single(lstMessages)
+                Assert.True(frmDtl.Visible)
+                AnswerMessageBox(DialogResult.Yes, Sub() frmDtl.cmdCancel.PerformClick())
+                Assert.False(frmDtl.DataUpdateFlag)
             End Using
         End Using
     End Sub

@@ -49,6 +49,36 @@ Public Class MasterSummaryImportTest
     End Sub
 
     <Fact>
+    Public Sub EmptyMastersAndNoAccountScreens()
+        Using frmMain As New KakeiboEx.frmMain
+            frmMain.Show()
+            Application.DoEvents()
+            Using frm = OpenMasterMente()
+                ' 口座と費目をすべて削除した一覧では、順番ボタンは何もしない
+                For Each dgv In {frm.dgvKouzaMaster, frm.dgvHimokuMaster}
+                    frm.tab.SelectedIndex = If(dgv Is frm.dgvKouzaMaster, 0, 1)
+                    For Each dgr As DataGridViewRow In dgv.Rows
+                        dgr.Selected = True
+                    Next
+                    AnswerMessageBox(DialogResult.Yes, Sub() frm.cmdDel.PerformClick())
+                    Assert.Equal(0, dgv.Rows.Count)
+                    frm.cmdSeqPlus.PerformClick()
+                    frm.cmdSeqMin.PerformClick()
+                Next
+            End Using
+            ' 口座が無ければ、グラフとCSVインポートは開かずに知らせる
+            CallMethod(frmMain, "SetKouzaCmbItem")
+            Dim lstMessages = AnswerMessageBox(DialogResult.OK, Sub()
+                                                                    frmMain.mnuChartBalTC.PerformClick()
+                                                                    frmMain.mnuChartHimoku.PerformClick()
+                                                                    frmMain.mnuCsvImport.PerformClick()
+                                                                End Sub)
+            Assert.Equal(3, lstMessages.Count)
+            Assert.All(lstMessages, Sub(m) Assert.StartsWith("口座が登録されていないため", m))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub CategoryLimitedToAccountShowsOnlyThere()
         Using frmMain = OpenSampleBook()
             Using frm = OpenMasterMente()

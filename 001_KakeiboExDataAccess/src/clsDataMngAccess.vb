@@ -350,31 +350,33 @@ Public Class clsDataMngAccess
 		Dim oleDbcon As New OleDb.OleDbConnection()
 		oleDbcon.ConnectionString = Me.strDbcon
 		oleDbcon.Open()
+		' The connection is closed in Finally, so a failed read does not keep the file open.
+		Try
+			' 取引一覧を読み込む
+			daTorihiki = New OleDb.OleDbDataAdapter("SELECT * FROM TORIHIKI", oleDbcon)
+			' Fill merges rows by primary key, so calling ReadData again updates existing rows
+			' instead of duplicating them, and rows removed from the file stay in the table.
+			daTorihiki.Fill(dtTorihikiTable)
 
-		' 取引一覧を読み込む
-		daTorihiki = New OleDb.OleDbDataAdapter("SELECT * FROM TORIHIKI", oleDbcon)
-		' Fill merges rows by primary key, so calling ReadData again updates existing rows
-		' instead of duplicating them, and rows removed from the file stay in the table.
-		daTorihiki.Fill(dtTorihikiTable)
+			' 取引明細を読み込む
+			daTorihikiMeisai = New OleDb.OleDbDataAdapter("SELECT * FROM TORIHIKI_MEISAI", oleDbcon)
+			daTorihikiMeisai.Fill(dtTorihikiMeisaiTable)
 
-		' 取引明細を読み込む
-		daTorihikiMeisai = New OleDb.OleDbDataAdapter("SELECT * FROM TORIHIKI_MEISAI", oleDbcon)
-		daTorihikiMeisai.Fill(dtTorihikiMeisaiTable)
+			' 口座マスタデータを読み込む
+			daKouza = New OleDb.OleDbDataAdapter("SELECT * FROM MST_KOUZA", oleDbcon)
+			daKouza.Fill(dtKouzaMasterTable)
 
-		' 口座マスタデータを読み込む
-		daKouza = New OleDb.OleDbDataAdapter("SELECT * FROM MST_KOUZA", oleDbcon)
-		daKouza.Fill(dtKouzaMasterTable)
+			' 費目マスタデータを読み込む
+			daHimoku = New OleDb.OleDbDataAdapter("SELECT * FROM MST_HIMOKU", oleDbcon)
+			daHimoku.Fill(dtHimokuMasterTable)
 
-		' 費目マスタデータを読み込む
-		daHimoku = New OleDb.OleDbDataAdapter("SELECT * FROM MST_HIMOKU", oleDbcon)
-		daHimoku.Fill(dtHimokuMasterTable)
-
-		' Numberテーブルを読み込む
-		daNumber = New OleDb.OleDbDataAdapter("SELECT * FROM SYS_NUMBER", oleDbcon)
-		daNumber.Fill(dtNumberTable)
-
-		' The adapters keep a reference to this connection after it is closed.
-		oleDbcon.Close()
+			' Numberテーブルを読み込む
+			daNumber = New OleDb.OleDbDataAdapter("SELECT * FROM SYS_NUMBER", oleDbcon)
+			daNumber.Fill(dtNumberTable)
+		Finally
+			' The adapters keep a reference to this connection after it is closed.
+			oleDbcon.Close()
+		End Try
 	End Sub
 
 #End Region

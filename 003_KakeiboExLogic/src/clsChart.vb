@@ -67,7 +67,7 @@ Public Class clsChart
             Return strErrorMessage
         End Get
         Set(value As String)
-            strErrorMessage = ""
+            strErrorMessage = value
         End Set
     End Property
 

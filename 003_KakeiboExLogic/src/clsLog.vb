@@ -75,8 +75,8 @@ Public Class clsLog
         Dim strOldFileName As String = strFilePathName + ".old"
 
         ' Rotates only when the file exceeds 1048576 bytes (1024 * 1024), so a file of exactly 1
-        ' MB stays. FileInfo.Length throws if the log file does not exist.
-        If (objFileInfo.Length > 1024 * 1024) Then
+        ' MB stays. A log file that could not be created is not rotated.
+        If objFileInfo.Exists AndAlso (objFileInfo.Length > 1024 * 1024) Then
             ' MoveTo fails when the target exists, so the previous backup is removed first and
             ' only one .old copy is kept.
             If System.IO.File.Exists(strOldFileName) Then

@@ -484,6 +484,11 @@ Public Class clsMasterMente
                 Exit Function
             End If
         End If
+        If IsDBNull(dvKouzaMasterView(intEditingIndex).Item("口座名称")) OrElse dvKouzaMasterView(intEditingIndex).Item("口座名称") = "" Then
+            strErrorMessage = "口座名称は必須です。"
+            CheckKouzaMaster = True
+            Exit Function
+        End If
 
         If IsDBNull(dvKouzaMasterView(intEditingIndex).Item("開始日")) Then
             strErrorMessage = "開始日を入力してください。"
@@ -504,7 +509,7 @@ Public Class clsMasterMente
         End If
 
         If IsDBNull(dvKouzaMasterView(intEditingIndex).Item("メモ")) = False Then
-            If byteEncord.GetByteCount(dvKouzaMasterView(intEditingIndex).Item("メモ")) > 30 Then
+            If byteEncord.GetByteCount(dvKouzaMasterView(intEditingIndex).Item("メモ")) > 50 Then
                 strErrorMessage = "メモの文字が全角25文字・半角50文字を超えています。"
                 Return True
             End If
@@ -553,7 +558,7 @@ Public Class clsMasterMente
         End If
 
         If IsDBNull(dvHimokuMasterView(intEditingIndex).Item("メモ")) = False Then
-            If byteEncord.GetByteCount(dvHimokuMasterView(intEditingIndex).Item("メモ")) > 30 Then
+            If byteEncord.GetByteCount(dvHimokuMasterView(intEditingIndex).Item("メモ")) > 50 Then
                 strErrorMessage = "メモの文字が全角25文字・半角50文字を超えています。"
                 Return True
             End If

@@ -18,7 +18,8 @@ Public Class clsNumberMng
 
     ''' <summary>
     ''' Below 1000, the counter becomes the code, for example 7 gives "K007". At exactly 1000,
-    ''' the first unused code from K001 to K999 is returned instead.
+    ''' the first unused code from K001 to K999 is returned instead, and the counter goes back to
+    ''' 999 so the next call scans again.
     ''' </summary>
     Public Function GenerateKouzaCode() As String
         Dim i As Int16
@@ -31,11 +32,12 @@ Public Class clsNumberMng
             For i = 1 To 999
                 If g_objDataMng.KouzaMasterTable.Select("KOUZA_CODE='" & "K" & Format(i, "000") & "'").Length = 0 Then 'OK
                     GenerateKouzaCode = "K" & Format(i, "000")
+                    drNumber.Item("NUMBER_VALUE") = 999
                     Exit Function
                 End If
             Next i
 
-            ' When every code is taken, the counter is set back to 999 so the next call
+            ' When every code is taken, the counter is also set back to 999 so the next call
             ' rescans. The empty return means no code is free.
             drNumber.Item("NUMBER_VALUE") = 999
 
@@ -60,6 +62,7 @@ Public Class clsNumberMng
             For i = 1 To 999
                 If g_objDataMng.HimokuMasterTable.Select("HIMOKU_CODE='" & "H" & Format(i, "000") & "'").Length = 0 Then 'OK
                     GenerateHimokuCode = "H" & Format(i, "000")
+                    drNumber.Item("NUMBER_VALUE") = 999
                     Exit Function
                 End If
             Next i

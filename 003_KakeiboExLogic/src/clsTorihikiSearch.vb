@@ -401,7 +401,7 @@ Public Class clsTorihikiSearch
             End If
             drSimTorihiki("支払日") = Format(Trn.T.Item("SHIHARAI_DATE"), "yyyy/MM/dd")
             ' The weekday shown is the first character of the system-locale day name.
-            drSimTorihiki("曜日") = WeekdayName(Weekday(CDate(drSimTorihiki("支払日")), vbSunday), False, FirstDayOfWeek.System).Substring(0, 1)
+            drSimTorihiki("曜日") = WeekdayName(Weekday(CDate(drSimTorihiki("支払日")), vbSunday), False, FirstDayOfWeek.Sunday).Substring(0, 1)
             drSimTorihiki("データ種別") = objMasterItem.GetDatakindName(Trn.T.Item("DATA_KIND"))
             drSimTorihiki("摘要") = Trn.T.Item("TEKIYOU")
             ' "#,0." shows thousands separators and no fractional digits, so 1234567 shows as
@@ -422,7 +422,7 @@ Public Class clsTorihikiSearch
 
             seq = seq + 1
 
-            strProcMessage = "読み込み中（" & seq & "件）"
+            strProcMessage = "読み込み中（" & seq - 1 & "件）"
         Next
 
         ' From here on the view is ordered by display order, so a view index is a screen position.
@@ -453,7 +453,7 @@ Public Class clsTorihikiSearch
         'データ作成
         drSimTorihiki("取引番号") = objTorihikiDetail.TorihikiNo
         drSimTorihiki("支払日") = objTorihikiDetail.ShiharaiDate
-        drSimTorihiki("曜日") = WeekdayName(Weekday(CDate(drSimTorihiki("支払日")), vbSunday), False, FirstDayOfWeek.System).Substring(0, 1)
+        drSimTorihiki("曜日") = WeekdayName(Weekday(CDate(drSimTorihiki("支払日")), vbSunday), False, FirstDayOfWeek.Sunday).Substring(0, 1)
 
         drSimTorihiki("データ種別") = objMasterItem.GetDatakindName(objTorihikiDetail.DataKindCode)
 
@@ -1039,7 +1039,7 @@ Public Class clsTorihikiSearch
             dvDispSimTorihikiView(intEditingRowIndex).Item("順番") = objTorihikiDetail.Seq
             dvDispSimTorihikiView(intEditingRowIndex).Item("取引番号") = objTorihikiDetail.TorihikiNo
             dvDispSimTorihikiView(intEditingRowIndex).Item("支払日") = objTorihikiDetail.ShiharaiDate
-            dvDispSimTorihikiView(intEditingRowIndex).Item("曜日") = WeekdayName(Weekday(CDate(objTorihikiDetail.ShiharaiDate), vbSunday), False, FirstDayOfWeek.System).Substring(0, 1)
+            dvDispSimTorihikiView(intEditingRowIndex).Item("曜日") = WeekdayName(Weekday(CDate(objTorihikiDetail.ShiharaiDate), vbSunday), False, FirstDayOfWeek.Sunday).Substring(0, 1)
             Return False
         End If
     End Function
@@ -1149,6 +1149,7 @@ Public Class clsTorihikiSearch
         'ファイル読込(ShiftJIS)
         Dim objStreamReader As New System.IO.StreamReader(p_strFilePath, System.Text.Encoding.GetEncoding("Shift_JIS"))
         strBuff = objStreamReader.ReadToEnd()
+        objStreamReader.Close()
 
         'strBuffを1行ずつ読込む
         Dim objStringReader As New System.IO.StringReader(strBuff)

@@ -18,4 +18,17 @@ Public Class StartTest
         End Using
     End Sub
 
+    <Fact>
+    Public Sub LogThatCannotBeWrittenOnlyWarns()
+        ' ログを書けない（フォルダが無い）時は知らせるだけで、呼び出し元は続く
+        Dim objLog As New clsLog(IO.Path.Combine(IO.Path.GetTempPath(), Guid.NewGuid.ToString("N"), "KakeiboEx.log"))
+        g_blnLogWriteOn = True
+        Try
+            Dim lstMessages = AnswerMessageBox(DialogResult.OK, Sub() objLog.write("Test", "I", "x"))
+            Assert.Single(lstMessages)
+        Finally
+            g_blnLogWriteOn = False
+        End Try
+    End Sub
+
 End Class

@@ -385,6 +385,11 @@ Public Class frmMain
         Dim wTrans As frmTrans
         Dim wRet As Int16
 
+        If cmbKouza.Items.Count = 0 Then
+            MsgBox("口座が登録されていないため、振替を入力できません。マスタメンテナンスで口座を登録してください。", vbInformation, "振替入力")
+            Exit Sub
+        End If
+
         wTrans = New frmTrans
         wTrans.ShowDialog()
 
@@ -1837,6 +1842,12 @@ Public Class frmMain
     ''' <remarks></remarks>
     Private Sub mnuMeisai_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuMeisai.Click
         Dim frmMstr As frmTorihikiDetail
+
+        ' The detail search starts on the first account, so with no accounts it is not opened.
+        If cmbKouza.Items.Count = 0 Then
+            MsgBox("口座が登録されていないため、明細を検索できません。マスタメンテナンスで口座を登録してください。", vbInformation, "明細検索")
+            Exit Sub
+        End If
 
         '画面起動
         frmMstr = New frmTorihikiDetail

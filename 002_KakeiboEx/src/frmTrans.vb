@@ -10,8 +10,8 @@ Public Class frmTrans
         cmbTrnFromKouza.DropDownStyle = ComboBoxStyle.DropDownList
         cmbTrnFromKouza.Items.Clear()
         cmbTrnFromKouza.Items.AddRange(objTrans.TrnFromKouzaArray.ToArray)  'InPut Array of Kouza;
-        ' Throws on an empty account list; raises SelectedIndexChanged, which loads the category
-        ' list.
+        ' frmMain opens this screen only when an account exists. Raises SelectedIndexChanged,
+        ' which loads the category list.
         cmbTrnFromKouza.SelectedIndex = 0
         objTrans.TrnFromKouzaIndex = CShort(cmbTrnFromKouza.SelectedIndex)
         cmbTrnFromHimoku.DropDownStyle = ComboBoxStyle.DropDownList

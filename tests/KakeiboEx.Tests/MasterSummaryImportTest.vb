@@ -66,14 +66,16 @@ Public Class MasterSummaryImportTest
                     frm.cmdSeqMin.PerformClick()
                 Next
             End Using
-            ' 口座が無ければ、グラフとCSVインポートは開かずに知らせる
+            ' 口座が無ければ、振替、明細検索、グラフとCSVインポートは開かずに知らせる
             CallMethod(frmMain, "SetKouzaCmbItem")
             Dim lstMessages = AnswerMessageBox(DialogResult.OK, Sub()
+                                                                    frmMain.cmbTrans.PerformClick()
+                                                                    frmMain.mnuMeisai.PerformClick()
                                                                     frmMain.mnuChartBalTC.PerformClick()
                                                                     frmMain.mnuChartHimoku.PerformClick()
                                                                     frmMain.mnuCsvImport.PerformClick()
                                                                 End Sub)
-            Assert.Equal(3, lstMessages.Count)
+            Assert.Equal(5, lstMessages.Count)
             Assert.All(lstMessages, Sub(m) Assert.StartsWith("口座が登録されていないため", m))
         End Using
     End Sub

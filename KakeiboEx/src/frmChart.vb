@@ -155,7 +155,7 @@ Public Class frmChart
             ' The whole table is scanned once per account and rows of other accounts are skipped.
             For lngCnt As Int32 = 0 To myobjChart.ChartBalTCTable.Rows.Count - 1
                 If strKouza(index) = myobjChart.ChartBalTCTable.Rows(lngCnt).Item("口座コード") Then
-                    g_objLog.write("DispBalTC", "I", CStr("X=" & myobjChart.ChartBalTCTable.Rows(lngCnt).Item("日付") & " Y=" & myobjChart.ChartBalTCTable.Rows(lngCnt).Item("金額")))
+                    g_objLog.write("DispBalTC", "I", "X=" & myobjChart.ChartBalTCTable.Rows(lngCnt).Item("日付") & " Y=" & myobjChart.ChartBalTCTable.Rows(lngCnt).Item("金額"))
                     chtChart.Series(index).Points.AddXY(myobjChart.ChartBalTCTable.Rows(lngCnt).Item("日付"), myobjChart.ChartBalTCTable.Rows(lngCnt).Item("金額"))
                 End If
             Next
@@ -222,11 +222,11 @@ Public Class frmChart
         chtChart.Series(0).Name = CStr(cmbWhereKouza.SelectedItem)
 
         For lngCnt As Int32 = 0 To myobjChart.ChartHimokuTable.Rows.Count - 1
-            g_objLog.write("DispBalTC", "I", CStr("X=" & myobjChart.ChartHimokuTable.Rows(lngCnt).Item("費目名") & " Y=" & myobjChart.ChartHimokuTable.Rows(lngCnt).Item("金額")))
+            g_objLog.write("DispBalTC", "I", "X=" & myobjChart.ChartHimokuTable.Rows(lngCnt).Item("費目名") & " Y=" & myobjChart.ChartHimokuTable.Rows(lngCnt).Item("金額"))
             chtChart.Series(0).Points.AddXY(myobjChart.ChartHimokuTable.Rows(lngCnt).Item("費目名"), myobjChart.ChartHimokuTable.Rows(lngCnt).Item("金額"))
             ' Setting the label by lngCnt works because the new series starts empty, so point
             ' index equals row index.
-            chtChart.Series(0).Points(lngCnt).Label = CStr(myobjChart.ChartHimokuTable.Rows(lngCnt).Item("費目名") & vbCrLf & Format(myobjChart.ChartHimokuTable.Rows(lngCnt).Item("金額"), "#,0."))
+            chtChart.Series(0).Points(lngCnt).Label = myobjChart.ChartHimokuTable.Rows(lngCnt).Item("費目名") & vbCrLf & Format(myobjChart.ChartHimokuTable.Rows(lngCnt).Item("金額"), "#,0.")
         Next
 
         g_objLog.write("DispBalTC", "I", "グラフ表示完了")

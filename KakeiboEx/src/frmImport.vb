@@ -61,7 +61,6 @@ Public Class frmImport
         Next
 
         Me.dgvNewliHimokuCol2.DisplayStyle = DataGridViewComboBoxDisplayStyle.ComboBox
-        Me.dgvNewliHimokuCol2.DisplayStyle = DataGridViewComboBoxDisplayStyle.ComboBox
         Me.dgvNewliHimokuCol2.FlatStyle = FlatStyle.Popup
 
         Me.dgvNewlyHimoku.Columns.Add(Me.dgvNewliHimokuCol1)

@@ -497,7 +497,6 @@ Public Class frmMain
                 g_objLog.write("dgvTorihiki_EditingControlShowing", "I", "列名：データ種別")
                 dataGridViewComboBox = CType(e.Control, DataGridViewComboBoxEditingControl)
                 dataGridViewComboBox.DrawMode = DrawMode.Normal
-                dataGridViewComboBox = CType(e.Control, DataGridViewComboBoxEditingControl)
             End If
 
         End If
@@ -633,8 +632,8 @@ Public Class frmMain
     ''' <remarks></remarks>
     Private Sub dgvTorihiki_CellPainting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellPaintingEventArgs) Handles dgvTorihiki.CellPainting
         If (e.PaintParts And DataGridViewPaintParts.SelectionBackground) = DataGridViewPaintParts.SelectionBackground Then
-            Select Case (CInt(e.State)) And 32
-                Case 32
+            Select Case e.State And DataGridViewElementStates.Selected
+                Case DataGridViewElementStates.Selected
                     Exit Sub
             End Select
         End If

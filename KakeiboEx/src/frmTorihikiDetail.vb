@@ -674,7 +674,7 @@ Public Class frmTorihikiDetail
                     ' セルにコンボボックスの値を設定
                     If dataGridViewComboBox.SelectedIndex > 0 Then
                         'コンボボックスのインデックス設定
-                        objTorihikiMeisai.TorihikiMeisaiView.Item(objTorihikiMeisai.EditingRowIndex)("費目選択インデックス") = CInt(dataGridViewComboBox.SelectedIndex - 1)
+                        objTorihikiMeisai.TorihikiMeisaiView.Item(objTorihikiMeisai.EditingRowIndex)("費目選択インデックス") = dataGridViewComboBox.SelectedIndex - 1
                         ' The old type's direction is captured here because the next step
                         ' overwrites 費目タイプ with the new type.
                         If IsDBNull(objTorihikiMeisai.TorihikiMeisaiView.Item(objTorihikiMeisai.EditingRowIndex)("費目タイプ")) Then
@@ -971,7 +971,7 @@ Public Class frmTorihikiDetail
                 While objTorihikiMeisai.Processing
                     ' The progress bar keeps its default 0-100 range, so Progress has to stay
                     ' within it or the assignment throws.
-                    stbProgress.Value = CInt(objTorihikiMeisai.Progress)
+                    stbProgress.Value = objTorihikiMeisai.Progress
                     System.Threading.Thread.Sleep(1)
                     'デリゲートでメインスレッドから画面制御
                     Me.Invoke(New SetTorihikiMeisaiInfo(AddressOf DispStatusBarMessage))
@@ -999,7 +999,7 @@ Public Class frmTorihikiDetail
                     ' the same sorted list with the same leading blank. Setting it fires the
                     ' SelectedIndexChanged handler, and the later commit runs CellValidated, so
                     ' each row gets its type and amounts just as a manual pick would.
-                    DirectCast(dataGridViewComboBox, System.Windows.Forms.ComboBox).SelectedIndex = cmbUpHimoku.SelectedIndex
+                    dataGridViewComboBox.SelectedIndex = cmbUpHimoku.SelectedIndex
                     dgvTorihikiMeisai.CurrentCell = Nothing
                 Next
 
@@ -1021,7 +1021,7 @@ Public Class frmTorihikiDetail
 
     'デリゲートでメインスレッドから画面制御
     Private Sub DispStatusBarMessage()
-        stbMessage1.Text = "処理中・・・" & CInt(objTorihikiMeisai.Progress) & "%"
+        stbMessage1.Text = "処理中・・・" & objTorihikiMeisai.Progress & "%"
     End Sub
 
 

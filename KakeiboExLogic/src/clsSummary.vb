@@ -167,8 +167,8 @@ Public Class clsSummary
         Where (TM.Field(Of String)("DELETE_FLAG") Is Nothing Or TM.Field(Of String)("DELETE_FLAG") = "0") _
                 And (T.Field(Of String)("DELETE_FLAG") Is Nothing Or T.Field(Of String)("DELETE_FLAG") = "0") _
                 And (HM.Field(Of String)("TYPE") = "1" Or HM.Field(Of String)("TYPE") = "3") _
-                And CDate(T.Field(Of Date)("SHIHARAI_DATE")) >= strBase _
-                And CDate(T.Field(Of Date)("SHIHARAI_DATE")) <= strBaseTemp _
+                And T.Field(Of Date)("SHIHARAI_DATE") >= strBase _
+                And T.Field(Of Date)("SHIHARAI_DATE") <= strBaseTemp _
                 And (strKouzaCode = "" Or strKouzaCode <> "" And strKouzaCode = T.Field(Of String)("KOUZA_CODE"))
 
 
@@ -199,8 +199,8 @@ Public Class clsSummary
                 Where (TM.Field(Of String)("DELETE_FLAG") Is Nothing Or TM.Field(Of String)("DELETE_FLAG") = "0") _
                         And (T.Field(Of String)("DELETE_FLAG") Is Nothing Or T.Field(Of String)("DELETE_FLAG") = "0") _
                         And (HM.Field(Of String)("TYPE") = "2" Or HM.Field(Of String)("TYPE") = "4") _
-                        And CDate(T.Field(Of Date)("SHIHARAI_DATE")) >= strBase _
-                        And CDate(T.Field(Of Date)("SHIHARAI_DATE")) <= strBaseTemp _
+                        And T.Field(Of Date)("SHIHARAI_DATE") >= strBase _
+                        And T.Field(Of Date)("SHIHARAI_DATE") <= strBaseTemp _
                         And (strKouzaCode = "" Or strKouzaCode <> "" And strKouzaCode = T.Field(Of String)("KOUZA_CODE"))
 
         For Each row In qry2

@@ -500,7 +500,7 @@ Public Class clsTorihikiDetail
                Where Not IsDBNull(TM.Item("出金")) _
                Select CDec(TM.Item("出金"))
 
-        Return CDec(myResultVals.Sum)
+        Return myResultVals.Sum
 
     End Function
 
@@ -510,7 +510,7 @@ Public Class clsTorihikiDetail
                Where Not IsDBNull(TM.Item("入金")) _
                Select CDec(TM.Item("入金"))
 
-        Return CDec(myResultVals.Sum)
+        Return myResultVals.Sum
 
     End Function
 
@@ -681,7 +681,7 @@ Public Class clsTorihikiDetail
                 dvTorihikiMeisaiView.Item(Idx).Item("新規変更削除フラグ") = "U"
             Else
                 If dvTorihikiMeisaiView.Item(Idx).Item("新規変更削除フラグ") = "D" Then
-                    myDataRow = CType(g_objDataMng.TorihikiMeisaiTable.Select("TORIHIKI_NO='" & strTorihikiNo & "' AND MEISAI_NO = " & dvTorihikiMeisaiView.Item(Idx).Item("明細番号"))(0), DataRow)
+                    myDataRow = g_objDataMng.TorihikiMeisaiTable.Select("TORIHIKI_NO='" & strTorihikiNo & "' AND MEISAI_NO = " & dvTorihikiMeisaiView.Item(Idx).Item("明細番号"))(0)
                     myDataRow.Item("DELETE_FLAG") = "1"
                 Else
                     ' The shared row is found by entry and line number; if several match, the last
@@ -875,7 +875,7 @@ Public Class clsTorihikiDetail
 
             ' The text after "=" goes to clsCalc, while 金額入力値 keeps the full input with "=" so the
             ' formula can be shown again.
-            objCalc = New clsCalc(CStr(p_InputValue.ToString.Substring(1)))
+            objCalc = New clsCalc(p_InputValue.ToString.Substring(1))
             If objCalc.ErrorFlag = False Then
                 dvTorihikiMeisaiView.Item(intEditingRowIndex).Item(strTargetStr) = Format(objCalc.Result, "#,0.")
                 dvTorihikiMeisaiView.Item(intEditingRowIndex).Item("金額入力値") = p_InputValue
@@ -975,7 +975,7 @@ Public Class clsTorihikiDetail
             ' When the date differs from the stored header, SEQ moves to the end of the new date,
             ' replacing any earlier value.
             If strBeforeUpShiharaiDate <> objShiharaiDate Then
-                intSeq = CLng(NzInt(g_objDataMng.TorihikiTable.Compute("MAX(SEQ)", "SHIHARAI_DATE='" & objShiharaiDate & "'"))) + 1
+                intSeq = NzInt(g_objDataMng.TorihikiTable.Compute("MAX(SEQ)", "SHIHARAI_DATE='" & objShiharaiDate & "'")) + 1
             End If
             Return False
         End If

@@ -1,8 +1,8 @@
 Public Class frmImport
     Dim dgvColNameCol1 As DataGridViewTextBoxColumn = New DataGridViewTextBoxColumn
     Dim dgvColNameCol2 As DataGridViewComboBoxColumn = New DataGridViewComboBoxColumn
-    Dim dgvNewliHimokuCol1 As DataGridViewTextBoxColumn = New DataGridViewTextBoxColumn
-    Dim dgvNewliHimokuCol2 As DataGridViewComboBoxColumn = New DataGridViewComboBoxColumn
+    Dim dgvNewlyHimokuCol1 As DataGridViewTextBoxColumn = New DataGridViewTextBoxColumn
+    Dim dgvNewlyHimokuCol2 As DataGridViewComboBoxColumn = New DataGridViewComboBoxColumn
 
     Dim dataGridViewColNameComboBox As DataGridViewComboBoxEditingControl = Nothing
     Dim dataGridViewTypeComboBox As DataGridViewComboBoxEditingControl = Nothing
@@ -46,25 +46,25 @@ Public Class frmImport
         Me.dgvColSet.DataSource = myobjImport.SettingColName
 
         '新しく追加される費目用グリッド
-        Me.dgvNewliHimokuCol1.HeaderText = "費目名"
-        Me.dgvNewliHimokuCol1.DataPropertyName = Me.dgvNewliHimokuCol1.HeaderText
-        Me.dgvNewliHimokuCol1.Name = Me.dgvNewliHimokuCol1.HeaderText
-        Me.dgvNewliHimokuCol1.Width = 80
-        Me.dgvNewliHimokuCol2.HeaderText = "タイプ"
-        Me.dgvNewliHimokuCol2.DataPropertyName = Me.dgvNewliHimokuCol2.HeaderText
-        Me.dgvNewliHimokuCol2.Name = Me.dgvNewliHimokuCol2.HeaderText
-        Me.dgvNewliHimokuCol2.Width = 80
+        Me.dgvNewlyHimokuCol1.HeaderText = "費目名"
+        Me.dgvNewlyHimokuCol1.DataPropertyName = Me.dgvNewlyHimokuCol1.HeaderText
+        Me.dgvNewlyHimokuCol1.Name = Me.dgvNewlyHimokuCol1.HeaderText
+        Me.dgvNewlyHimokuCol1.Width = 80
+        Me.dgvNewlyHimokuCol2.HeaderText = "タイプ"
+        Me.dgvNewlyHimokuCol2.DataPropertyName = Me.dgvNewlyHimokuCol2.HeaderText
+        Me.dgvNewlyHimokuCol2.Name = Me.dgvNewlyHimokuCol2.HeaderText
+        Me.dgvNewlyHimokuCol2.Width = 80
 
-        Me.dgvNewliHimokuCol2.Items.Clear()
+        Me.dgvNewlyHimokuCol2.Items.Clear()
         For ii As Int16 = 0 To myobjMasterScreenItem.HimokuType.Rows.Count - 1
-            Me.dgvNewliHimokuCol2.Items.Add(myobjMasterScreenItem.HimokuType.Rows(ii).Item("HIMOKU_TYPE_NAME"))
+            Me.dgvNewlyHimokuCol2.Items.Add(myobjMasterScreenItem.HimokuType.Rows(ii).Item("HIMOKU_TYPE_NAME"))
         Next
 
-        Me.dgvNewliHimokuCol2.DisplayStyle = DataGridViewComboBoxDisplayStyle.ComboBox
-        Me.dgvNewliHimokuCol2.FlatStyle = FlatStyle.Popup
+        Me.dgvNewlyHimokuCol2.DisplayStyle = DataGridViewComboBoxDisplayStyle.ComboBox
+        Me.dgvNewlyHimokuCol2.FlatStyle = FlatStyle.Popup
 
-        Me.dgvNewlyHimoku.Columns.Add(Me.dgvNewliHimokuCol1)
-        Me.dgvNewlyHimoku.Columns.Add(Me.dgvNewliHimokuCol2)
+        Me.dgvNewlyHimoku.Columns.Add(Me.dgvNewlyHimokuCol1)
+        Me.dgvNewlyHimoku.Columns.Add(Me.dgvNewlyHimokuCol2)
         Me.dgvNewlyHimoku.AllowUserToAddRows = False
         Me.dgvNewlyHimoku.AutoGenerateColumns = False
 
@@ -110,7 +110,7 @@ Public Class frmImport
         End If
     End Sub
 
-    Private Sub cmdNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdFileDialog.Click
+    Private Sub cmdFileDialog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdFileDialog.Click
         'OpenFileDialogクラスのインスタンスを作成 
         Dim ofd As New OpenFileDialog()
 
@@ -153,7 +153,7 @@ Public Class frmImport
         Else
             Me.txtParseRes.Text = myobjImport.ParseResult
         End If
-        Call SetColNameCoboboxItem()
+        Call SetColNameComboboxItem()
 
         Call SetCtrlEnable()
     End Sub
@@ -162,7 +162,7 @@ Public Class frmImport
         'object(項目名、列名)を再構築
         myobjImport.IsHeadFirstLine = Me.chkIsHeadFirstLine.Checked
         myobjImport.SetColName()
-        Call SetColNameCoboboxItem()
+        Call SetColNameComboboxItem()
     End Sub
 
 #Region "対応列グリッドイベント"
@@ -233,7 +233,7 @@ Public Class frmImport
 #End Region
 
 
-    Private Sub SetColNameCoboboxItem()
+    Private Sub SetColNameComboboxItem()
         If Not myobjImport.ColNameArray Is Nothing Then
             For ii As Int16 = 0 To Me.dgvColSet.Rows.Count - 1
                 ' Cell values are cleared before the item list is replaced, so no cell holds a

@@ -1278,31 +1278,31 @@ Public Class frmMain
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub dgvTorihiki_SelectionChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles dgvTorihiki.SelectionChanged
-        Dim lngNyukin As Decimal
-        Dim lngShukkin As Decimal
-        Dim lngGoukei As Decimal
+        Dim decNyukin As Decimal
+        Dim decShukkin As Decimal
+        Dim decGoukei As Decimal
 
         If dgvTorihiki.SelectedRows.Count > 0 Then
 
-            lngNyukin = 0
-            lngShukkin = 0
+            decNyukin = 0
+            decShukkin = 0
 
             For i As Int32 = 0 To dgvTorihiki.SelectedRows.Count - 1
 
                 ' DBNull cells are skipped. With 入金 3,000 and 出金 1,200 selected, the status bar
                 ' shows 3,000, 1,200 and a total of 1,800. A larger 出金 gives a negative total.
                 If Not IsDBNull(dgvTorihiki.SelectedRows(i).Cells.Item("入金").Value) Then
-                    lngNyukin = lngNyukin + CDec(dgvTorihiki.SelectedRows(i).Cells.Item("入金").Value)
+                    decNyukin = decNyukin + CDec(dgvTorihiki.SelectedRows(i).Cells.Item("入金").Value)
                 End If
 
                 If Not IsDBNull(dgvTorihiki.SelectedRows(i).Cells.Item("出金").Value) Then
-                    lngShukkin = lngShukkin + CDec(dgvTorihiki.SelectedRows(i).Cells.Item("出金").Value)
+                    decShukkin = decShukkin + CDec(dgvTorihiki.SelectedRows(i).Cells.Item("出金").Value)
                 End If
             Next
 
-            lngGoukei = lngNyukin - lngShukkin
+            decGoukei = decNyukin - decShukkin
 
-            stbInfo1.Text = "入金計：" & lngNyukin.ToString("#,0") & " 出金計：" & lngShukkin.ToString("#,0") & "　合計：" & lngGoukei.ToString("#,0")
+            stbInfo1.Text = "入金計：" & decNyukin.ToString("#,0") & " 出金計：" & decShukkin.ToString("#,0") & "　合計：" & decGoukei.ToString("#,0")
 
         Else
             stbInfo1.Text = ""
@@ -1517,7 +1517,7 @@ Public Class frmMain
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub cmdDel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdDel.Click, mnuDelete.Click
-        Dim wRetu As Int16
+        Dim wRet As Int16
 
         g_objLog.write("cmdDel_Click", "I", "■イベント：削除が開始")
 
@@ -1533,8 +1533,8 @@ Public Class frmMain
             End If
             picStatus.Image = New Bitmap(myAssembly.GetManifestResourceStream("KakeiboEx.proc.gif"))
 
-            wRetu = MsgBox("選択されているデータ（" & CStr(dgvTorihiki.SelectedRows.Count) & "行）を削除します。よろしいですか。", MsgBoxStyle.YesNo, "削除")
-            If wRetu = MsgBoxResult.Yes Then
+            wRet = MsgBox("選択されているデータ（" & CStr(dgvTorihiki.SelectedRows.Count) & "行）を削除します。よろしいですか。", MsgBoxStyle.YesNo, "削除")
+            If wRet = MsgBoxResult.Yes Then
                 ' Handles both the delete button and the row-header menu, working on all selected
                 ' rows.
                 For Each dgr As DataGridViewRow In dgvTorihiki.SelectedRows
@@ -1840,7 +1840,7 @@ Public Class frmMain
     ''' <param name="e"></param>
     ''' <remarks></remarks>
     Private Sub mnuMeisai_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuMeisai.Click
-        Dim frmMstr As frmTorihikiDetail
+        Dim frmDtl As frmTorihikiDetail
 
         ' The detail search starts on the first account, so with no accounts it is not opened.
         If cmbKouza.Items.Count = 0 Then
@@ -1849,15 +1849,15 @@ Public Class frmMain
         End If
 
         '画面起動
-        frmMstr = New frmTorihikiDetail
-        frmMstr.Mode = "2"
-        frmMstr.WhereSetKouzaIndex = 0
-        frmMstr.TorihikiDetail = New KakeiboExLogic.clsTorihikiDetail
-        frmMstr.TorihikiDetail.Mode = "2"
-        frmMstr.ShowDialog()
+        frmDtl = New frmTorihikiDetail
+        frmDtl.Mode = "2"
+        frmDtl.WhereSetKouzaIndex = 0
+        frmDtl.TorihikiDetail = New KakeiboExLogic.clsTorihikiDetail
+        frmDtl.TorihikiDetail.Mode = "2"
+        frmDtl.ShowDialog()
 
         '前残高
-        If frmMstr.DataUpdateFlag = True Then
+        If frmDtl.DataUpdateFlag = True Then
             objTorihikiSearch.UpAllBalance()
             Call Search()
         End If

@@ -336,7 +336,7 @@ Next01:
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub dgvTorihiki_CellValidated(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvKouzaMaster.CellValidated, dgvHimokuMaster.CellValidated
+    Private Sub dgv_CellValidated(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvKouzaMaster.CellValidated, dgvHimokuMaster.CellValidated
 
         g_objLog.write("dgvTorihiki_CellValidated", "I", "■イベント：セルが検証を完了した後開始")
 
@@ -495,7 +495,7 @@ Next01:
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub dgvTorihikiMeisai_RowLeave(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvKouzaMaster.RowLeave, dgvHimokuMaster.RowLeave
+    Private Sub dgv_RowLeave(ByVal sender As System.Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgvKouzaMaster.RowLeave, dgvHimokuMaster.RowLeave
         g_objLog.write("dgvTorihikiMeisai_RowLeave", "I", "■イベント：行が入力フォーカスを失い、現在の行ではなくなったが開始")
 
         '処理：更新可能に設定

@@ -745,7 +745,7 @@ Public Class frmTorihikiDetail
     End Sub
 
     '明細行が検証を行っているとき
-    Private Sub dgvTorihiki_RowValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgvTorihikiMeisai.RowValidating
+    Private Sub dgvTorihikiMeisai_RowValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellCancelEventArgs) Handles dgvTorihikiMeisai.RowValidating
         g_objLog.Write("dgvTorihiki_RowValidating", "I", "■イベント：行が検証を行っているときが開始")
 
         If objTorihikiMeisai.EditingRowIndex <> -1 Then
@@ -935,7 +935,7 @@ Public Class frmTorihikiDetail
     End Sub
 
     '取引明細　日付入力用のテキストボックス変更イベント
-    Private Sub txtDate_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dtpShiharaiDate.ValueChanged
+    Private Sub dtpShiharaiDate_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dtpShiharaiDate.ValueChanged
         g_objLog.Write("txtDate_TextChanged", "I", "■イベント：取引日付、支払日変更が開始")
         '変更フラグをON
         blnModifyFlag = True
@@ -946,7 +946,7 @@ Public Class frmTorihikiDetail
         Dim objMaster As clsMasterScreenItem
         Dim strKouzaCodeUp As String
         'スレッドの生成
-        Dim thread1 As New System.Threading.Thread(AddressOf objTorihikiMeisai.UpdateAllHimokuCode)
+        Dim objThread As New System.Threading.Thread(AddressOf objTorihikiMeisai.UpdateAllHimokuCode)
 
         g_objLog.Write("cmdUpHimoku_Click", "I", "■イベント：費目一括更新が開始")
         stbProgress.Visible = True
@@ -966,7 +966,7 @@ Public Class frmTorihikiDetail
 
                 'スレッド処理キック
                 objTorihikiMeisai.Processing = True
-                thread1.Start()
+                objThread.Start()
                 'スレッド実行中の場合
                 While objTorihikiMeisai.Processing
                     ' The progress bar keeps its default 0-100 range, so Progress has to stay

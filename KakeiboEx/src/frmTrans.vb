@@ -44,7 +44,7 @@ Public Class frmTrans
         cmbTrnToHimoku.SelectedIndex = 0
     End Sub
 
-    Private Sub cmbTrandFromKouza_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbTrnFromKouza.SelectedIndexChanged
+    Private Sub cmbTrnFromKouza_SelectedIndexChanged(sender As Object, e As EventArgs) Handles cmbTrnFromKouza.SelectedIndexChanged
         objTrans.TrnFromKouzaIndex = CShort(cmbTrnFromKouza.SelectedIndex)
         SetTrnFromHimokuItem()
 

@@ -258,7 +258,7 @@ Public Class clsImport
             MyReader.TextFieldType = FileIO.FieldType.Delimited
             MyReader.SetDelimiters(",")
 
-            Dim MyNo As Int16 = -1
+            Dim intColCount As Int16 = -1
             Dim R As DataRow
             Dim intRowNo As Int64 = 0
 
@@ -285,24 +285,24 @@ Public Class clsImport
                     ' physical line when rows were skipped.
                     intRowNo += 1
 
-                    If MyNo = -1 Then
+                    If intColCount = -1 Then
                         Dim R_Col As DataColumn
                         Dim j As Int16
 
 
                         ' The first kept row fixes the column count for the whole file.
-                        MyNo = currentRow.Length
+                        intColCount = currentRow.Length
                         dtImportCsvData.Columns.Clear()
                         R_Col = New DataColumn("行番号", Type.GetType("System.Int64"))
                         dtImportCsvData.Columns.Add(R_Col)
-                        For j = 0 To MyNo - 1
+                        For j = 0 To intColCount - 1
                             R_Col = New DataColumn("列" & j + 1)
                             dtImportCsvData.Columns.Add(R_Col)
                         Next
                     End If
 
                     '1行目のカラム数と1行目以降の項目数が異なっていればエラー
-                    If MyNo <> currentRow.Length Then
+                    If intColCount <> currentRow.Length Then
                         ' On a mismatch the table is emptied; ProcStep, ParseResult and the row
                         ' count keep their previous values.
                         strErrorMessage = "CSVの列数が1行目と一致しません。"

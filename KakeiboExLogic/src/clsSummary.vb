@@ -159,7 +159,7 @@ Public Class clsSummary
         Next
         'サマリテーブル（一時）1.取込データを集計用テーブルに作成
         'LINQによる記述(出金データ)
-        Dim qry = From TM In g_objDataMng.TorihikiMeisaiTable.AsEnumerable _
+        Dim qryOut = From TM In g_objDataMng.TorihikiMeisaiTable.AsEnumerable _
                           Join T In g_objDataMng.TorihikiTable.AsEnumerable _
                             On TM.Field(Of String)("TORIHIKI_NO") Equals T.Field(Of String)("TORIHIKI_NO") _
         Join HM In dtDataSource.AsEnumerable _
@@ -172,7 +172,7 @@ Public Class clsSummary
                 And (strKouzaCode = "" Or strKouzaCode <> "" And strKouzaCode = T.Field(Of String)("KOUZA_CODE"))
 
 
-        For Each row In qry
+        For Each row In qryOut
             Dim dr As DataRow = dtSumTempTable.NewRow
 
             ' The date is stored as text in the header format so that each row is grouped under
@@ -191,7 +191,7 @@ Public Class clsSummary
 
         'サマリテーブル（一時）1.取込データを集計用テーブルに作成
         'LINQによる記述(入金データ)
-        Dim qry2 = From TM In g_objDataMng.TorihikiMeisaiTable.AsEnumerable _
+        Dim qryIn = From TM In g_objDataMng.TorihikiMeisaiTable.AsEnumerable _
                    Join T In g_objDataMng.TorihikiTable.AsEnumerable _
                      On TM.Field(Of String)("TORIHIKI_NO") Equals T.Field(Of String)("TORIHIKI_NO") _
                 Join HM In dtDataSource.AsEnumerable _
@@ -203,7 +203,7 @@ Public Class clsSummary
                         And T.Field(Of Date)("SHIHARAI_DATE") <= strBaseTemp _
                         And (strKouzaCode = "" Or strKouzaCode <> "" And strKouzaCode = T.Field(Of String)("KOUZA_CODE"))
 
-        For Each row In qry2
+        For Each row In qryIn
             Dim dr As DataRow = dtSumTempTable.NewRow
 
             dr("日付") = Format(CDate(row.T("SHIHARAI_DATE")), strDateFormat)
@@ -269,32 +269,32 @@ Public Class clsSummary
             dtSummaryResTable.Rows.Add(drRes)
         Next
 
-        Dim drRes2 As DataRow = dtSummaryResTable.NewRow
+        Dim drResOutSum As DataRow = dtSummaryResTable.NewRow
         For i4 As Integer = 0 To dtSummaryResTable.Columns.Count - 1
             If blnYoteiMiketuTaisyou Then
-                drRes2.Item(i4) = 0.ToString & vbCrLf & 0.ToString
+                drResOutSum.Item(i4) = 0.ToString & vbCrLf & 0.ToString
             Else
-                drRes2.Item(i4) = 0
+                drResOutSum.Item(i4) = 0
             End If
         Next
-        drRes2.Item(0) = "出金合計"
+        drResOutSum.Item(0) = "出金合計"
         ' Stops before 行種別, and 計 is skipped by name, so only period columns are read from the
         ' arrays. 計 collects their sum.
         For i2 As Int16 = 1 To dtSummaryResTable.Columns.Count - 2
             If dtSummaryResTable.Columns(i2).ColumnName <> "計" And _
             dtSummaryResTable.Columns(i2).ColumnName <> "行種別" Then
-                AddValueDecPos(drRes2.Item(i2), decArraySum(i2 - 1), 1)
+                AddValueDecPos(drResOutSum.Item(i2), decArraySum(i2 - 1), 1)
                 If blnYoteiMiketuTaisyou Then
-                    AddValueDecPos(drRes2.Item(i2), decArraySumYotei(i2 - 1), 2)
+                    AddValueDecPos(drResOutSum.Item(i2), decArraySumYotei(i2 - 1), 2)
                 End If
-                AddValueDecPos(drRes2.Item("計"), decArraySum(i2 - 1), 1)
+                AddValueDecPos(drResOutSum.Item("計"), decArraySum(i2 - 1), 1)
                 If blnYoteiMiketuTaisyou Then
-                    AddValueDecPos(drRes2.Item("計"), decArraySumYotei(i2 - 1), 2)
+                    AddValueDecPos(drResOutSum.Item("計"), decArraySumYotei(i2 - 1), 2)
                 End If
             End If
         Next
-        drRes2.Item("行種別") = "出金合計"
-        dtSummaryResTable.Rows.Add(drRes2)
+        drResOutSum.Item("行種別") = "出金合計"
+        dtSummaryResTable.Rows.Add(drResOutSum)
         ' Saved so the difference row can read this total after more rows are added.
         Dim intIndexOut As Integer = dtSummaryResTable.Rows.Count - 1
 
@@ -340,48 +340,48 @@ Public Class clsSummary
             dtSummaryResTable.Rows.Add(drRes)
         Next
 
-        Dim drRes3 As DataRow = dtSummaryResTable.NewRow
+        Dim drResInSum As DataRow = dtSummaryResTable.NewRow
         For i5 As Integer = 0 To dtSummaryResTable.Columns.Count - 1
             If blnYoteiMiketuTaisyou Then
-                drRes3.Item(i5) = 0.ToString & vbCrLf & 0.ToString
+                drResInSum.Item(i5) = 0.ToString & vbCrLf & 0.ToString
             Else
-                drRes3.Item(i5) = 0
+                drResInSum.Item(i5) = 0
             End If
         Next
-        drRes3.Item(0) = "入金合計"
+        drResInSum.Item(0) = "入金合計"
         For i2 As Int16 = 1 To dtSummaryResTable.Columns.Count - 2
             If dtSummaryResTable.Columns(i2).ColumnName <> "計" And _
             dtSummaryResTable.Columns(i2).ColumnName <> "行種別" Then
-                AddValueDecPos(drRes3.Item(i2), decArraySumIn(i2 - 1), 1)
+                AddValueDecPos(drResInSum.Item(i2), decArraySumIn(i2 - 1), 1)
                 If blnYoteiMiketuTaisyou Then
-                    AddValueDecPos(drRes3.Item(i2), decArraySumInYotei(i2 - 1), 2)
+                    AddValueDecPos(drResInSum.Item(i2), decArraySumInYotei(i2 - 1), 2)
                 End If
-                AddValueDecPos(drRes3.Item("計"), decArraySumIn(i2 - 1), 1)
+                AddValueDecPos(drResInSum.Item("計"), decArraySumIn(i2 - 1), 1)
                 If blnYoteiMiketuTaisyou Then
-                    AddValueDecPos(drRes3.Item("計"), decArraySumInYotei(i2 - 1), 2)
+                    AddValueDecPos(drResInSum.Item("計"), decArraySumInYotei(i2 - 1), 2)
                 End If
             End If
         Next
-        drRes3.Item("行種別") = "入金合計"
-        dtSummaryResTable.Rows.Add(drRes3)
+        drResInSum.Item("行種別") = "入金合計"
+        dtSummaryResTable.Rows.Add(drResInSum)
         ' Income total index, paired with intIndexOut for the difference row.
         Dim intIndexIn As Integer = dtSummaryResTable.Rows.Count - 1
 
         '--------------------------------------------------
         '出金データを入金データから引く
-        Dim drRes4 As DataRow = dtSummaryResTable.NewRow
-        drRes4.Item(0) = "入金-出金"
+        Dim drResDiff As DataRow = dtSummaryResTable.NewRow
+        drResDiff.Item(0) = "入金-出金"
         ' Replaced in the loop below, which also covers 計.
-        drRes4("計") = 0
+        drResDiff("計") = 0
         For i2 As Integer = 1 To dtSummaryResTable.Columns.Count - 1
             ' The difference is taken column by column over the period columns and 計, so the
             ' difference row always has the same one-line or two-line shape as the totals.
             If dtSummaryResTable.Columns(i2).ColumnName <> "行種別" Then
-                drRes4.Item(i2) = DiffCellValue(dtSummaryResTable.Rows(intIndexIn).Item(i2), dtSummaryResTable.Rows(intIndexOut).Item(i2))
+                drResDiff.Item(i2) = DiffCellValue(dtSummaryResTable.Rows(intIndexIn).Item(i2), dtSummaryResTable.Rows(intIndexOut).Item(i2))
             End If
         Next
-        drRes4.Item("行種別") = "入金-出金"
-        dtSummaryResTable.Rows.Add(drRes4)
+        drResDiff.Item("行種別") = "入金-出金"
+        dtSummaryResTable.Rows.Add(drResDiff)
 
 
     End Sub

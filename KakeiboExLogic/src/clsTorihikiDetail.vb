@@ -383,7 +383,7 @@ Public Class clsTorihikiDetail
         Next
 
         'データ取得                                 
-        Dim myTorihiki2 = From TM In g_objDataMng.TorihikiMeisaiTable _
+        Dim myTorihikiMeisais = From TM In g_objDataMng.TorihikiMeisaiTable _
                Join HM In dtHimokuMaster _
                On TM.Field(Of String)("HIMOKU_CODE") _
                Equals HM.Field(Of String)("HIMOKU_CODE") _
@@ -408,7 +408,7 @@ Public Class clsTorihikiDetail
         Dim myDataRow As DataRow
 
         intDisplayNo = 1
-        For Each myResult In myTorihiki2
+        For Each myResult In myTorihikiMeisais
 
             myDataRow = dtTorihikiMeisai.NewRow
             If Not IsDBNull(myResult.TM("TORIHIKI_DATE")) Then

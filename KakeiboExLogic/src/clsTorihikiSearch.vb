@@ -837,7 +837,7 @@ Public Class clsTorihikiSearch
         Dim seqA As Int32
 
         '変更開始順番
-        Dim intSaveSeqNo As String(,) = New String(1, 0) {}
+        Dim strSaveSeqNo As String(,) = New String(1, 0) {}
 
         '移動元行の取引番号を保存
         intIndex = NzInt(dvDispSimTorihikiView(p_intIndex).Item("順番"))
@@ -878,24 +878,24 @@ Public Class clsTorihikiSearch
                 ' Rows after the source keep their SEQ.
                 For i As Integer = 0 To dv.Count - 1
                     If dv.Item(i).Item("TORIHIKI_NO") = strSrcTorihikiNo Then
-                        ReDim Preserve intSaveSeqNo(1, i)
-                        intSaveSeqNo(0, i) = dv.Item(i).Item("TORIHIKI_NO")
-                        intSaveSeqNo(1, i) = 1
+                        ReDim Preserve strSaveSeqNo(1, i)
+                        strSaveSeqNo(0, i) = dv.Item(i).Item("TORIHIKI_NO")
+                        strSaveSeqNo(1, i) = 1
                         Exit For
                     Else
-                        ReDim Preserve intSaveSeqNo(1, i)
-                        intSaveSeqNo(0, i) = dv.Item(i).Item("TORIHIKI_NO")
-                        intSaveSeqNo(1, i) = i + 1 + 1
+                        ReDim Preserve strSaveSeqNo(1, i)
+                        strSaveSeqNo(0, i) = dv.Item(i).Item("TORIHIKI_NO")
+                        strSaveSeqNo(1, i) = i + 1 + 1
                     End If
                 Next
 
-                For i As Integer = 0 To intSaveSeqNo.GetLength(1) - 1
+                For i As Integer = 0 To strSaveSeqNo.GetLength(1) - 1
                     ' A same-day row hidden by the data-kind filter is not in the list; only its SEQ changes.
-                    rowA = dtSimTorihiki.Select("取引番号='" & intSaveSeqNo(0, i) & "'")
+                    rowA = dtSimTorihiki.Select("取引番号='" & strSaveSeqNo(0, i) & "'")
                     If rowA.Length > 0 Then
-                        rowA(0).Item("順番") = intSaveSeqNo(1, i)
+                        rowA(0).Item("順番") = strSaveSeqNo(1, i)
                     End If
-                    g_objDataMng.TorihikiTable.Select("TORIHIKI_NO='" & intSaveSeqNo(0, i) & "'")(0).Item("SEQ") = intSaveSeqNo(1, i)
+                    g_objDataMng.TorihikiTable.Select("TORIHIKI_NO='" & strSaveSeqNo(0, i) & "'")(0).Item("SEQ") = strSaveSeqNo(1, i)
                 Next
 
             Case "UP", "DOWN"
@@ -995,14 +995,14 @@ Public Class clsTorihikiSearch
         ElseIf Left(p_InputValue, 1) = "=" Then
             ' Text after the leading "=" goes to clsCalc. Its result is stored only when it
             ' reports no error.
-            Dim clsC As New clsCalc(p_InputValue.ToString.Substring(1))
+            Dim objCalc As New clsCalc(p_InputValue.ToString.Substring(1))
 
             'エラーでない時その値を、エラーの時エラーメッセージを返す
-            If Not clsC.ErrorFlag Then
-                dvDispSimTorihikiView.Item(intEditingRowIndex).Item(strInOrOut) = Format(clsC.Result, "#,0.")
+            If Not objCalc.ErrorFlag Then
+                dvDispSimTorihikiView.Item(intEditingRowIndex).Item(strInOrOut) = Format(objCalc.Result, "#,0.")
                 dvDispSimTorihikiView.Item(intEditingRowIndex).Item("金額入力値") = p_InputValue
             Else
-                MsgBox(clsC.ErrorMessage, MsgBoxStyle.Information, "エラー")
+                MsgBox(objCalc.ErrorMessage, MsgBoxStyle.Information, "エラー")
                 Return 1
             End If
         Else
@@ -1154,14 +1154,14 @@ Public Class clsTorihikiSearch
         'strBuffを1行ずつ読込む
         Dim objStringReader As New System.IO.StringReader(strBuff)
         '１行読込
-        Dim addRow As String = objStringReader.ReadLine()
-        Do While addRow IsNot Nothing
+        Dim strLine As String = objStringReader.ReadLine()
+        Do While strLine IsNot Nothing
             'イコール前を抽出し、項目がヒットしたらそれ以降を返す
-            Dim strkomoku() As String = addRow.Split("="c)
+            Dim strkomoku() As String = strLine.Split("="c)
             If strkomoku(0) = p_strKoumoku Then
                 Return strkomoku(1)
             End If
-            addRow = objStringReader.ReadLine()
+            strLine = objStringReader.ReadLine()
         Loop
         Return ""
 

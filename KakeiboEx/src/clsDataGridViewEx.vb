@@ -220,7 +220,7 @@ Public Class clsDataGridViewEx
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub dgvTorihiki_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
+    Private Sub clsDataGridViewEx_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Dim col As Short = CurrentCellAddress.X
         Dim row As Integer = CurrentCellAddress.Y
         Dim data As String
@@ -240,7 +240,6 @@ Public Class clsDataGridViewEx
             If TypeOf Columns.Item(col) Is DataGridViewTextBoxColumn Then
                 'now the column is textBox without background color.
                 If CurrentCell IsNot Nothing AndAlso Not CurrentCell.ReadOnly() Then
-                    Dim cutRow As Integer = CurrentCell.RowIndex
                     data = Clipboard.GetText()
                     If Not String.IsNullOrEmpty(data) Then
                         'replace line feed

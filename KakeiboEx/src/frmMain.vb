@@ -33,7 +33,7 @@ Public Class frmMain
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub Form1_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmMain_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' The log is created first. Form_Closing uses a missing log to tell that load never got
         ' this far, and closes without prompting.
         g_objLog = New KakeiboExLogic.clsLog(g_strCurrentPath & "\KakeiboEx.log")
@@ -1105,7 +1105,7 @@ Public Class frmMain
         End If
     End Sub
 
-    Private Sub miOpenOldVerData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuOpenOldVerData.Click
+    Private Sub mnuOpenOldVerData_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuOpenOldVerData.Click
         Dim openFileDialog As New OpenFileDialog
         Dim wNewFilePath As String
         Dim wErr As Boolean
@@ -1558,7 +1558,7 @@ Public Class frmMain
 
     End Sub
 
-    Private Sub cmdUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSeqMin.Click, cmdSeqPlus.Click, cmdSeqTop.Click
+    Private Sub cmdSeq_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSeqMin.Click, cmdSeqPlus.Click, cmdSeqTop.Click
         g_objLog.write("cmdDel_Click", "I", "■イベント：↑↓ボタンクリックが開始")
 
         If dgvTorihiki.CurrentCell IsNot Nothing Then
@@ -1711,7 +1711,7 @@ Public Class frmMain
     ''' <param name="sender"></param>
     ''' <param name="e"></param>
     ''' <remarks></remarks>
-    Private Sub miCopyInput_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCopyInput.Click
+    Private Sub mnuCopyInput_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuCopyInput.Click
         Dim frmDtl As frmTorihikiDetail
 
         g_objLog.write("dgvTorihiki_CellContentClick", "I", "■イベント：コンテキストメニュー　コピーを入力が開始")

@@ -598,7 +598,7 @@ Next01:
     ''' 【順番→】ボタン押下
     ''' </summary>
     ''' <remarks></remarks>
-    Private Sub cmdUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSeqMin.Click, cmdSeqPlus.Click
+    Private Sub cmdSeq_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSeqMin.Click, cmdSeqPlus.Click
         g_objLog.write("cmdDel_Click", "I", "■イベント：↑↓ボタンクリックが開始")
 
         '口座マスタの場合（行が無く現在のセルが無い時は何もしない）

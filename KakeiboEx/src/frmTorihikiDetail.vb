@@ -903,7 +903,7 @@ Public Class frmTorihikiDetail
     End Sub
 
     'データグリッドの行上に移動、または下に移動
-    Private Sub cmdUp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSeqMin.Click, cmdSeqPlus.Click
+    Private Sub cmdSeq_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdSeqMin.Click, cmdSeqPlus.Click
         g_objLog.Write("cmdDel_Click", "I", "■イベント：↑↓ボタンクリックが開始")
 
         If Not dgvTorihikiMeisai.CurrentCell Is Nothing Then

@@ -700,7 +700,6 @@ Public Class clsMasterMente
     '---------------------------------------------------------------------
     Public Sub UpHimokuMasterData()
         Dim dtrHimoku As DataRow
-        Dim clsMaster As New clsMasterScreenItem
 
         For intI As Int16 = 0 To (dtHimokuMasterTable.Rows.Count - 1)
             If dtHimokuMasterTable(intI)("新規変更削除フラグ") = "N" Then

@@ -793,9 +793,7 @@ Public Class clsTorihikiDetail
     Public Sub MoveSeq(ByVal p_intIndex As Integer, ByVal p_strUpDown As String)
 
         Dim intSeq As Integer
-        Dim intMeisaiNo As Integer
         intSeq = dvTorihikiMeisaiView.Item(p_intIndex).Item("順番")
-        intMeisaiNo = dvTorihikiMeisaiView.Item(p_intIndex).Item("明細番号")
         Dim dvHenkosaki As DataView
         dvHenkosaki = New DataView(dtTorihikiMeisai)
         dvHenkosaki.RowFilter = c_dvFillter

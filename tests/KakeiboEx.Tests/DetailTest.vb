@@ -238,6 +238,25 @@ Public Class DetailTest
     End Sub
 
     <Fact>
+    Public Sub MovingFirstLineOfUnsavedEntry()
+        Using frm = OpenSampleBook()
+            ' 保存前の取引の明細では、一行目に明細番号がない
+            frm.cmdNew.PerformClick()
+            EditCell(frm.dgvTorihiki, 3, "費目", 1)
+            EditCell(frm.dgvTorihiki, 3, "出金", "100")
+            frm.dgvTorihiki.CurrentCell = frm.dgvTorihiki("明細", 3)
+            Using frmDtl = OpenDetail(frm, "")
+                frmDtl.cmdNew.PerformClick()
+                EditCell(frmDtl.dgvTorihikiMeisai, 1, "費目", 4)
+                EditCell(frmDtl.dgvTorihikiMeisai, 1, "出金", "300")
+                frmDtl.dgvTorihikiMeisai.CurrentCell = frmDtl.dgvTorihikiMeisai(1, 0)
+                frmDtl.cmdSeqPlus.PerformClick()
+                Assert.Equal({"300", "100"}, frmDtl.TorihikiDetail.TorihikiMeisaiView.Cast(Of DataRowView).Select(Function(r) Convert.ToString(r("出金"))))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub AddedLineAfterDeletedLinesGetsNewNumber()
         Using frm = OpenSampleBook()
             AddThirdLine()

@@ -237,7 +237,16 @@ Public Class MasterSummaryImportTest
             g_objDataMng.HimokuMasterTable.Rows.Find("H001")("USE_ONLY_KOUZA_CODE") = "K002"
             Using frm = ParseCsv(c_strCsv, False)
                 Assert.Equal({"食費", "新費目X"}, frm.dgvNewlyHimoku.Rows.Cast(Of DataGridViewRow).Select(Function(r) CStr(r.Cells("費目名").Value)))
+                ' 取り込むと、その行は一度だけ、この口座で使える新しい食費で出金に入る
+                EditCell(frm.dgvNewlyHimoku, 0, "タイプ", 0)
+                EditCell(frm.dgvNewlyHimoku, 1, "タイプ", 0)
+                frm.dgvNewlyHimoku.CurrentCell = frm.dgvNewlyHimoku(0, 0)
+                Assert.Equal({"インポート処理が完了しました。"}, AnswerMessageBox(DialogResult.OK, Sub() frm.cmdImport.PerformClick()))
             End Using
+            Assert.Equal(7, g_objDataMng.TorihikiTable.Rows.Count)
+            Dim objMeisai = g_objDataMng.TorihikiMeisaiTable.Select("HIMOKU_CODE='" & CStr(g_objDataMng.HimokuMasterTable.Select("HIMOKU_NAME='食費' AND HIMOKU_CODE<>'H001'")(0)("HIMOKU_CODE")) & "'")
+            Assert.Single(objMeisai)
+            Assert.Equal(1200D, CDec(objMeisai(0)("KINGAKU")))
         End Using
     End Sub
 

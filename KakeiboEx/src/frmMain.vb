@@ -1723,8 +1723,14 @@ Public Class frmMain
 
         If dgvTorihiki.SelectedRows.Count = 1 Then
 
+            ' As when 支出・収入を入力 is pressed, the row being entered is checked and stored first,
+            ' and a refused row stops the copy. Storing it can move the chosen row in the list.
+            Dim objCopyRow As DataRow = CType(dgvTorihiki.SelectedRows(0).DataBoundItem, DataRowView).Row
+            dgvTorihiki.CurrentCell = Nothing
+            If dgvTorihiki.CurrentCell IsNot Nothing Then Exit Sub
+
             '編集中の行を特定
-            objTorihikiSearch.EditingRowIndex = dgvTorihiki.SelectedRows(0).Index
+            objTorihikiSearch.EditingRowIndex = dgvTorihiki.Rows.Cast(Of DataGridViewRow).First(Function(r) CType(r.DataBoundItem, DataRowView).Row Is objCopyRow).Index
 
             frmDtl = New frmTorihikiDetail
             frmDtl.Mode = "1"

@@ -1089,14 +1089,14 @@ Public Class frmTorihikiDetail
                 objTorihikiMeisai.DataKindCode = cmbDataKind.SelectedIndex + 1
                 objTorihikiMeisai.ShiharaiDate = dtpShiharaiDate.Text
 
+                ' Clearing the category filter makes the rule and the loop below see every line, not
+                ' just the ones the search left visible.
+                objTorihikiMeisai.ExeFillter("")
+
                 '取引データの唯一の行が摘要が未入力で引数に指定された場合、取引データの摘要と一致していないので
                 If objTorihikiMeisai.TorihikiMeisaiView.Count = 1 Then
                     objTorihikiMeisai.Tekiyou = objTorihikiMeisai.TorihikiMeisaiView.Item(0)("摘要")
                 End If
-
-                ' Clearing the category filter makes the loop below check and save every line, not
-                ' just the ones the search left visible.
-                objTorihikiMeisai.ExeFillter("")
 
                 For ix = 0 To objTorihikiMeisai.TorihikiMeisaiView.Count - 1
                     ' CheckTorihikiMeisaiValue checks the row at EditingRowIndex, so the index is

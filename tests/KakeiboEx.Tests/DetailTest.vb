@@ -76,25 +76,38 @@ Public Class DetailTest
     <Fact>
     Public Sub CopyIsStoredAsNewTransaction()
         Using frm = OpenSampleBook()
-            frm.dgvTorihiki.ClearSelection()
-            frm.dgvTorihiki.Rows(RowOf(frm, "T000004")).Selected = True
+            ' 入力中の行（費目なし、次に一覧の途中の日付）があれば、先に検証され保存される
+            frm.cmdNew.PerformClick()
+            EditCell(frm.dgvTorihiki, 3, "摘要", "x")
             Dim lstMessages As New List(Of String)
-            WithDialogs(Sub(dlg)
-                            If TypeOf dlg Is KakeiboEx.frmTorihikiDetail Then
-                                CType(dlg, KakeiboEx.frmTorihikiDetail).cmdOk.PerformClick()
-                            Else
-                                lstMessages.Add(MessageText(dlg))
-                                dlg.DialogResult = DialogResult.OK
-                            End If
-                        End Sub,
-                        Sub() frm.mnuCopyInput.PerformClick())
-            Assert.Empty(lstMessages)
+            For Each blnRefused In {True, False}
+                If Not blnRefused Then
+                    EditCell(frm.dgvTorihiki, 3, "支払日", New Date(Now.Year, 1, 6))
+                    EditCell(frm.dgvTorihiki, 3, "費目", 1)
+                    EditCell(frm.dgvTorihiki, 3, "出金", "100")
+                End If
+                frm.dgvTorihiki.CurrentCell = frm.dgvTorihiki("入金", 3)
+                frm.dgvTorihiki.ClearSelection()
+                frm.dgvTorihiki.Rows(RowOf(frm, "T000004")).Selected = True
+                WithDialogs(Sub(dlg)
+                                If TypeOf dlg Is KakeiboEx.frmTorihikiDetail Then
+                                    CType(dlg, KakeiboEx.frmTorihikiDetail).cmdOk.PerformClick()
+                                Else
+                                    lstMessages.Add(MessageText(dlg))
+                                    dlg.DialogResult = DialogResult.OK
+                                End If
+                            End Sub,
+                            Sub() frm.mnuCopyInput.PerformClick())
+            Next
+            Assert.Equal({"費目は必須です。"}, lstMessages)
+            ' 断られた検証でT000005は使われている
+            Assert.Equal(New Date(Now.Year, 1, 6), g_objDataMng.TorihikiTable.Rows.Find("T000006")("SHIHARAI_DATE"))
 
-            Assert.Equal("K001", g_objDataMng.TorihikiTable.Rows.Find("T000005")("KOUZA_CODE"))
-            Assert.Equal("H001", Meisai("T000005", 1)("HIMOKU_CODE"))
-            Assert.Equal("H004", Meisai("T000005", 2)("HIMOKU_CODE"))
+            Assert.Equal("K001", g_objDataMng.TorihikiTable.Rows.Find("T000007")("KOUZA_CODE"))
+            Assert.Equal("H001", Meisai("T000007", 1)("HIMOKU_CODE"))
+            Assert.Equal("H004", Meisai("T000007", 2)("HIMOKU_CODE"))
             Assert.Equal(2, g_objDataMng.TorihikiMeisaiTable.Select("TORIHIKI_NO='T000004'").Length)
-            Assert.NotEqual(-1, RowOf(frm, "T000005"))
+            Assert.NotEqual(-1, RowOf(frm, "T000007"))
             Assert.Equal(New Date(Now.Year, 1, 12), g_objDataMng.TorihikiTable.Rows.Find("T000004")("SHIHARAI_DATE"))
             Assert.Equal(Now.Year & "/01/12", Cell(frm, "T000004", "支払日"))
         End Using
@@ -305,6 +318,20 @@ Public Class DetailTest
             Assert.Equal("H005", Meisai("T000004", 1)("HIMOKU_CODE"))
             Assert.Equal("H004", Meisai("T000004", 2)("HIMOKU_CODE"))
             Assert.Equal("H005", Meisai("T000004", 3)("HIMOKU_CODE"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub ApplyUnderFilterShowingOneLineKeepsEntryTekiyou()
+        Using frm = OpenSampleBook()
+            g_objDataMng.TorihikiTable.Rows.Find("T000004")("TEKIYOU") = "bus"
+            frm.cmdSearch.PerformClick()
+            Using frmDtl = OpenDetail(frm, "T000004")
+                frmDtl.cmbWhereHimoku.SelectedIndex = 4
+                frmDtl.cmdSearch.PerformClick()
+                AnswerMessageBox(DialogResult.OK, Sub() frmDtl.cmdOk.PerformClick())
+            End Using
+            Assert.Equal("bus", g_objDataMng.TorihikiTable.Rows.Find("T000004")("TEKIYOU"))
         End Using
     End Sub
 

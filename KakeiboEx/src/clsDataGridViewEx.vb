@@ -126,6 +126,8 @@ Public Class clsDataGridViewEx
     Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
         If blnMono AndAlso CurrentCell IsNot Nothing AndAlso Not ValidateCurrentRow() Then
             e.Cancel = True
+            ' As on .NET a refused row keeps the keyboard focus in the grid, so Esc reaches it.
+            Focus()
         End If
         MyBase.OnValidating(e)
     End Sub
@@ -228,10 +230,15 @@ Public Class clsDataGridViewEx
         'Deleteキー押下
         If e.KeyCode = Keys.Delete Or e.KeyCode = Keys.Back Then
             ' The blank is written inside an edit cycle so it is committed; a blank CalendarCell
-            ' is refilled with the current date on its next edit.
+            ' is refilled with the current date on its next edit. Mono's EndEdit commits the
+            ' editing control's text, so there the text box is blanked, as the user's typing does.
             If CurrentCell IsNot Nothing AndAlso Not CurrentCell.ReadOnly Then
                 BeginEdit(False)
-                Me(col, row).Value = ""
+                If blnMono AndAlso TypeOf EditingControl Is TextBox Then
+                    EditingControl.Text = ""
+                Else
+                    Me(col, row).Value = ""
+                End If
                 EndEdit()
 
             End If

@@ -160,6 +160,21 @@ Public Class MainScreenTest
     End Sub
 
     <Fact>
+    Public Sub EscapeAfterRefusedNewRowCancelsIt()
+        Using frm = OpenSampleBook()
+            ' 費目のない新規行は新規ボタンで断られ、一覧にフォーカスが残るのでEscで取り消せる
+            ClickButton(frm.cmdNew)
+            EditCell(Grid(frm), 3, "摘要", "aaa")
+            PressKey(Keys.Enter)
+            ' 押した時にフォーカスが移って断られる（メッセージがボタンを離す操作を受けるのでクリックにはならない）
+            Assert.Equal({"費目は必須です。"}, AnswerMessageBox(DialogResult.OK, Sub() frm.cmdNew.Focus()))
+            PressKey(Keys.Escape)
+            Assert.Empty(AnswerMessageBox(DialogResult.OK, Sub() ClickButton(frm.cmdNew)))
+            Assert.Equal(4, Grid(frm).Rows.Count)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EscapeDropsNewRow()
         Using frm = OpenSampleBook()
             frm.cmdNew.PerformClick()
@@ -184,6 +199,19 @@ Public Class MainScreenTest
             Assert.Equal(1500D, CDec(g_objDataMng.TorihikiMeisaiTable.Rows.Find({"T000001", 1})("KINGAKU")))
             Assert.Equal(7700D, Balance("T000004"))
             Assert.Equal("7,700", Cell(frm, "T000004", "残高"))
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub DeleteKeyClearsAmountAndBalancesFollow()
+        Using frm = OpenSampleBook()
+            Grid(frm).CurrentCell = Grid(frm)("出金", RowOf(frm, "T000001"))
+            Grid(frm).Focus()
+            PressKey(Keys.Delete)
+            Grid(frm).CurrentCell = Grid(frm)(0, RowOf(frm, "T000004"))
+
+            Assert.Equal(0D, CDec(g_objDataMng.TorihikiMeisaiTable.Rows.Find({"T000001", 1})("KINGAKU")))
+            Assert.Equal(9200D, Balance("T000004"))
         End Using
     End Sub
 

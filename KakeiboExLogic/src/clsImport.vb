@@ -450,9 +450,9 @@ Public Class clsImport
         viewHimoku.RowFilter = "USE_ONLY_KOUZA_CODE IS NULL OR USE_ONLY_KOUZA_CODE = '' OR USE_ONLY_KOUZA_CODE ='" & strKouzaCode & "'"
         viewHimoku.Sort = "SORT_NO"
 
-        ' Inner join with the categories this account may use (as in viewHimoku): a row whose
+        ' Inner join with the categories of viewHimoku, those this account may use: a row whose
         ' category value is not among them when the query runs is dropped without an error.
-        Dim sql = From I In dtImportCsvData Join HM In g_objDataMng.HimokuMasterTable.AsEnumerable.Where(Function(H) H.Field(Of String)("USE_ONLY_KOUZA_CODE") = "" Or H.Field(Of String)("USE_ONLY_KOUZA_CODE") = strKouzaCode) _
+        Dim sql = From I In dtImportCsvData Join HM In viewHimoku.Cast(Of DataRowView).Select(Function(v) v.Row) _
                             On I.Field(Of String)(CInt(dtSettingColName.Rows(C_HIMOKU_ROWNO)("列名選択インデックス"))) _
                             Equals HM.Field(Of String)("HIMOKU_NAME") _
                             Where IsHeadFirstLine = True And Not I.Field(Of Int64)("行番号") = 1 Or IsHeadFirstLine = False

@@ -126,8 +126,6 @@ Public Class clsDataGridViewEx
     Protected Overrides Sub OnValidating(ByVal e As System.ComponentModel.CancelEventArgs)
         If blnMono AndAlso CurrentCell IsNot Nothing AndAlso Not ValidateCurrentRow() Then
             e.Cancel = True
-            ' As on .NET a refused row keeps the keyboard focus in the grid, so Esc reaches it.
-            Focus()
         End If
         MyBase.OnValidating(e)
     End Sub
@@ -152,6 +150,9 @@ Public Class clsDataGridViewEx
                 Dim objArgs As New DataGridViewCellCancelEventArgs(CurrentCell.ColumnIndex, CurrentCell.RowIndex)
                 OnRowValidating(objArgs)
                 If objArgs.Cancel Then
+                    ' As on .NET a refused row keeps the keyboard focus in the grid, so Esc reaches
+                    ' it, whether the row was left for a button, another row or no cell.
+                    Focus()
                     Return False
                 End If
                 OnRowValidated(New DataGridViewCellEventArgs(objArgs.ColumnIndex, objArgs.RowIndex))

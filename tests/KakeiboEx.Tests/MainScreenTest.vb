@@ -171,6 +171,13 @@ Public Class MainScreenTest
             PressKey(Keys.Escape)
             Assert.Empty(AnswerMessageBox(DialogResult.OK, Sub() ClickButton(frm.cmdNew)))
             Assert.Equal(4, Grid(frm).Rows.Count)
+            ' 他の行のクリック（コピーを入力も同じ道筋）で断られた時も同じ
+            EditCell(Grid(frm), 3, "摘要", "aaa")
+            PressKey(Keys.Enter)
+            Assert.Equal({"費目は必須です。"}, AnswerMessageBox(DialogResult.OK, Sub() Grid(frm).CurrentCell = Grid(frm)(5, 0)))
+            PressKey(Keys.Escape)
+            Assert.Empty(AnswerMessageBox(DialogResult.OK, Sub() ClickButton(frm.cmdNew)))
+            Assert.Equal(4, Grid(frm).Rows.Count)
         End Using
     End Sub
 

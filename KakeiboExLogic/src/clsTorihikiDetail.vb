@@ -1046,7 +1046,8 @@ Public Class clsTorihikiDetail
         End If
 
 
-        If IsDBNull(dvTorihikiMeisaiView.Item(intEditingRowIndex).Item("費目")) Then
+        ' Under Mono a category list left without a pick stores an empty name instead of null.
+        If IsDBNull(dvTorihikiMeisaiView.Item(intEditingRowIndex).Item("費目")) OrElse dvTorihikiMeisaiView.Item(intEditingRowIndex).Item("費目") = "" Then
 
             strErrorMessage = "費目は必須です。"
             Return True

@@ -364,6 +364,19 @@ Public Class DetailTest
     End Sub
 
     <Fact>
+    Public Sub LineLeftWithoutCategoryPickIsRefused()
+        Using frm = OpenSampleBook()
+            Using frmDtl = OpenDetail(frm, "T000004")
+                ' 新規行の費目の一覧から選ばずに離れた行も、費目の無い行として断る
+                Dim dgv = frmDtl.dgvTorihikiMeisai
+                ClickButton(frmDtl.cmdNew)
+                EditCell(dgv, 2, "摘要", "bbb")
+                Assert.Equal({"費目は必須です。"}, AnswerMessageBox(DialogResult.OK, Sub() dgv.CurrentCell = dgv(3, 0)))
+            End Using
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub DeletingBlankNewLineRemovesIt()
         Using frm = OpenSampleBook()
             Using frmDtl = OpenDetail(frm, "T000004")
